@@ -1,0 +1,15 @@
+Namespace Win32
+
+    ''' <summary>
+    ''' COPYDATASTRUCT Win32 Structure
+    ''' </summary>
+    Public Structure COPYDATASTRUCT
+        ''' <summary>
+        ''' Fields stay in this order to match the native WM_COPYDATA layout.
+        ''' </summary>
+        Public dwData As Integer
+        Public cbData As Integer
+        Public lpData As Integer
+    End Structure
+
+End Namespace

@@ -1,0 +1,57 @@
+Partial Class frmMain
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents CtlButtonStrip1 As Misario.Windows.Controls.ctlButtonStrip
+    Friend WithEvents btnOK As System.Windows.Forms.Button
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
+    Friend WithEvents btnApply As System.Windows.Forms.Button
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents tabMain As System.Windows.Forms.TabControl
+    Friend WithEvents tpSettings As System.Windows.Forms.TabPage
+    Friend WithEvents tpUpdates As System.Windows.Forms.TabPage
+    Friend WithEvents pnlTop As Misario.Windows.Controls.ThemedPanel
+    Friend WithEvents lvUpdateHistory As System.Windows.Forms.ListView
+    Friend WithEvents chVersion As System.Windows.Forms.ColumnHeader
+    Friend WithEvents chDateReceived As System.Windows.Forms.ColumnHeader
+    Friend WithEvents chDateInstalled As System.Windows.Forms.ColumnHeader
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents tpRegistration As System.Windows.Forms.TabPage
+    Friend WithEvents ctxTrayIcon As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents mnuSettings As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ToolStripMenuItem2 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuExit As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuExitAndRestart As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents tpAbout As System.Windows.Forms.TabPage
+    Friend WithEvents pbMisarioLogo As Misario.Windows.Controls.Animation.AnimatedIcon
+    Friend WithEvents LabelProductName As CharacterDetectingLabel
+    Friend WithEvents _InstallSettingsCtl As Misario.Updates.ctlInstallSettings
+    Friend WithEvents pbStatusIcon As Misario.Windows.Controls.Animation.AnimatedIcon
+    Friend WithEvents _DownloadProgress As ctlDownloadProgress
+    Friend WithEvents lblStatus As System.Windows.Forms.Label
+    Friend WithEvents gbUpdateHistory As System.Windows.Forms.GroupBox
+    Friend WithEvents _CustomerInfoCtl As Misario.Updates.ctlCustomerInfo
+    Friend WithEvents gbCustomerInfo As System.Windows.Forms.GroupBox
+    Friend WithEvents mnuAbout As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents mnuUpdates As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents lblAppTitle As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents btnSetAdministrationPassword As System.Windows.Forms.Button
+    Friend WithEvents LabelDescription As CharacterDetectingLabel
+    Friend WithEvents lvReadyToInstall As System.Windows.Forms.ListView
+    Friend WithEvents ColumnHeader2 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader3 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ColumnHeader4 As System.Windows.Forms.ColumnHeader
+    Friend WithEvents chDateReleased As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ctxReadyToInstall As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents miInstallSingleUpdateNow As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents lblNextAutoInstallDate As System.Windows.Forms.Label
+    Friend WithEvents txtNextAutoInstallDate As System.Windows.Forms.TextBox
+    Friend WithEvents miInstallAllUpdatesNow As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents linkEmail As System.Windows.Forms.LinkLabel
+    Friend WithEvents linkWebsite As System.Windows.Forms.LinkLabel
+    Friend WithEvents lblFaxNumber As CharacterDetectingLabel
+    Friend WithEvents lblPhoneNumbers As CharacterDetectingLabel
+    Friend WithEvents ilMessages As System.Windows.Forms.ImageList
+End Class
