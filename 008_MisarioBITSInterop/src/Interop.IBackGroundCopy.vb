@@ -10,9 +10,166 @@ Imports Misario.BITS
 
 #Region "Interop Enums"
 
+Public Enum BG_JOB_STATE
+    BG_JOB_STATE_QUEUED = 0
+    BG_JOB_STATE_CONNECTING = 1
+    BG_JOB_STATE_TRANSFERRING = 2
+    BG_JOB_STATE_SUSPENDED = 3
+    BG_JOB_STATE_ERROR = 4
+    BG_JOB_STATE_TRANSIENT_ERROR = 5
+    BG_JOB_STATE_TRANSFERRED = 6
+    BG_JOB_STATE_ACKNOWLEDGED = 7
+    BG_JOB_STATE_CANCELLED = 8
+End Enum
+
+Public Enum BG_JOB_TYPE
+    BG_JOB_TYPE_DOWNLOAD = 0
+End Enum
+
 #End Region
 
 #Region "Interop Interfaces"
+
+''' <summary>
+''' The BITS service's coclass; on Windows, creating it starts a session with the service.
+''' </summary>
+<ComImport()>
+<Guid("4991D34B-80A1-4291-83B6-3328366B9097")>
+Public Class BackgroundCopyManager
+End Class
+
+''' <summary>
+''' Slots named _VtblGap{n}_{count} stand for native methods that are never called from here.
+''' </summary>
+<ComImport()>
+<Guid("5CE34C0D-0DC9-4C1F-897C-DAA1B78CEE7C")>
+<InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
+Public Interface IBackgroundCopyManager
+
+    Sub CreateJob(
+        <MarshalAs(UnmanagedType.LPWStr)> ByVal DisplayName As String,
+        ByVal Type As BG_JOB_TYPE,
+        ByRef pJobId As Guid,
+        <MarshalAs(UnmanagedType.Interface)> ByRef ppJob As IBackgroundCopyJob)
+
+    Sub GetJob(
+        ByRef jobID As Guid,
+        <MarshalAs(UnmanagedType.Interface)> ByRef ppJob As IBackgroundCopyJob)
+
+    Sub EnumJobs(
+        <MarshalAs(UnmanagedType.U4)> ByVal dwFlags As UInt32,
+        <MarshalAs(UnmanagedType.Interface)> ByRef ppEnum As IEnumBackgroundCopyJobs)
+
+End Interface
+
+<ComImport()>
+<Guid("37668D37-507E-4160-9316-26306D150B12")>
+<InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
+Public Interface IBackgroundCopyJob
+
+    ''' <summary>AddFileSet.</summary>
+    Sub _VtblGap1_1()
+
+    Sub AddFile(
+        <MarshalAs(UnmanagedType.LPWStr)> ByVal RemoteUrl As String,
+        <MarshalAs(UnmanagedType.LPWStr)> ByVal LocalName As String)
+
+    Sub EnumFiles(
+        <MarshalAs(UnmanagedType.Interface)> ByRef pEnum As IEnumBackgroundCopyFiles)
+
+    Sub Suspend()
+
+    Sub [Resume]()
+
+    Sub Cancel()
+
+    Sub Complete()
+
+    Sub GetId(ByRef pVal As Guid)
+
+    Sub [GetType](ByRef pVal As BG_JOB_TYPE)
+
+    Sub GetProgress(ByRef pVal As _BG_JOB_PROGRESS)
+
+    Sub GetTimes(ByRef pVal As _BG_JOB_TIMES)
+
+    Sub GetState(ByRef pVal As BG_JOB_STATE)
+
+    Sub GetError(
+        <MarshalAs(UnmanagedType.Interface)> ByRef ppError As IBackgroundCopyError)
+
+    ''' <summary>GetOwner.</summary>
+    Sub _VtblGap2_1()
+
+    Sub SetDisplayName(
+        <MarshalAs(UnmanagedType.LPWStr)> ByVal Val As String)
+
+    Sub GetDisplayName(
+        <MarshalAs(UnmanagedType.LPWStr)> ByRef pVal As String)
+
+    Sub SetDescription(
+        <MarshalAs(UnmanagedType.LPWStr)> ByVal Val As String)
+
+    Sub GetDescription(
+        <MarshalAs(UnmanagedType.LPWStr)> ByRef pVal As String)
+
+    ''' <summary>
+    ''' Set/GetPriority, Set/GetNotifyFlags, Set/GetNotifyInterface, Set/GetMinimumRetryDelay and
+    ''' Set/GetNoProgressTimeout.
+    ''' </summary>
+    Sub _VtblGap3_10()
+
+    Sub GetErrorCount(
+        <MarshalAs(UnmanagedType.U4)> ByRef Errors As UInt32)
+
+End Interface
+
+<ComImport()>
+<Guid("CA51E165-C365-424C-8D41-24AAA4FF3C40")>
+<InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
+Public Interface IEnumBackgroundCopyFiles
+
+    ''' <summary>
+    ''' As IEnumBackgroundCopyJobs.Next: pass 1 for celt; the end of the list sets pceltFetched to 0.
+    ''' </summary>
+    Sub [Next](
+        <MarshalAs(UnmanagedType.U4)> ByVal celt As UInt32,
+        <MarshalAs(UnmanagedType.Interface)> ByRef rgelt As IBackgroundCopyFile,
+        <[In](), Out(), MarshalAs(UnmanagedType.U4)> ByRef pceltFetched As UInt32)
+
+End Interface
+
+<ComImport()>
+<Guid("01B7BD23-FB88-4A77-8490-5891D3E4653A")>
+<InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
+Public Interface IBackgroundCopyFile
+
+    Sub GetRemoteName(
+        <MarshalAs(UnmanagedType.LPWStr)> ByRef pVal As String)
+
+    Sub GetLocalName(
+        <MarshalAs(UnmanagedType.LPWStr)> ByRef pVal As String)
+
+    Sub GetProgress(ByRef pVal As _BG_FILE_PROGRESS)
+
+End Interface
+
+<ComImport()>
+<Guid("19C613A0-FCB8-4F28-81AE-897C3D078F81")>
+<InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
+Public Interface IBackgroundCopyError
+
+    ''' <summary>GetError and GetFile.</summary>
+    Sub _VtblGap1_2()
+
+    ''' <summary>
+    ''' LanguageId is a LANGID; the text comes back in that language where the service has it.
+    ''' </summary>
+    Sub GetErrorDescription(
+        <MarshalAs(UnmanagedType.U4)> ByVal LanguageId As UInt32,
+        <MarshalAs(UnmanagedType.LPWStr)> ByRef pErrorDescription As String)
+
+End Interface
 
 ''' <summary>
 ''' Methods must stay in the native vtable order; reordering them would call the wrong entry.
