@@ -110,7 +110,7 @@ Public Class CryptoHelpers
             rnd.GetBytes(bRndNum)
             intRandomNumber = System.BitConverter.ToInt32(bRndNum, 0)
 
-            intStrRange = Math.Abs(intRandomNumber)
+            intStrRange = System.Math.Abs(intRandomNumber)
 
             sb.Append(passString.Chars(intStrRange Mod passString.Length))
 

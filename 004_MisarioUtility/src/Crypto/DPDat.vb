@@ -213,7 +213,7 @@ Namespace Crypto
             Dim perm As System.Security.Permissions.FileIOPermission
 
             If System.IO.File.Exists(_FileName) Then
-                perm = New System.Security.Permissions.FileIOPermission(Security.Permissions.PermissionState.None)
+                perm = New System.Security.Permissions.FileIOPermission(System.Security.Permissions.PermissionState.None)
                 perm.AddPathList(System.Security.Permissions.FileIOPermissionAccess.Read, _FileName)
                 perm.Demand()
             End If
@@ -281,7 +281,7 @@ Namespace Crypto
         Public Function Encrypt() As Boolean
             Dim perm As System.Security.Permissions.FileIOPermission
             If System.IO.File.Exists(_FileName) Then
-                perm = New System.Security.Permissions.FileIOPermission(Security.Permissions.PermissionState.None)
+                perm = New System.Security.Permissions.FileIOPermission(System.Security.Permissions.PermissionState.None)
                 perm.AddPathList(System.Security.Permissions.FileIOPermissionAccess.Read Or System.Security.Permissions.FileIOPermissionAccess.Write, _FileName)
                 perm.Demand()
             End If

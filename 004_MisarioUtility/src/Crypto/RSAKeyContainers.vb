@@ -14,7 +14,7 @@ Namespace Crypto
         Public Coefficient As String = ""
         Public PrivateExponent As String = ""
 
-        Public Function ToParameters() As Security.Cryptography.RSAParameters
+        Public Function ToParameters() As RSAParameters
             Dim r As New System.Security.Cryptography.RSAParameters
             r.Modulus = IO.IOHelpers.FromBase64(Me.Modulus)
             r.Exponent = IO.IOHelpers.FromBase64(Me.Exponent)
@@ -56,7 +56,7 @@ Namespace Crypto
         Public Function ToXml() As String
             Dim b As New StringBuilder
             Dim sw As New IO.StringWriterWithEncoding(b, System.Text.Encoding.UTF8)
-            Dim xw As New Xml.XmlTextWriter(sw)
+            Dim xw As New XmlTextWriter(sw)
 
             xw.WriteStartElement("RSAKeyValue")
             xw.WriteElementString("Modulus", Me.Modulus)
@@ -123,7 +123,7 @@ Namespace Crypto
         Public Function ToXml() As String
             Dim b As New StringBuilder
             Dim sw As New IO.StringWriterWithEncoding(b, System.Text.Encoding.UTF8)
-            Dim xw As New Xml.XmlTextWriter(sw)
+            Dim xw As New XmlTextWriter(sw)
 
             xw.WriteStartElement("RSAKeyValue")
             xw.WriteElementString("Modulus", Me.Modulus)

@@ -29,7 +29,7 @@ Namespace Data
             ' error is a FileNotFoundException.
             On Error GoTo ErrHandler
 
-            Dim m_ini As New IniSettings
+            Dim m_ini As New DbConnectionSettings
             Dim sBuf As String
             Dim sAddlConn As String
 
@@ -256,7 +256,7 @@ ErrHandler:
                     ' nothing.
                     Dim iSecond As Integer = Val(mtch.Groups("Second").Value)
                     ' Math.Round rounds to even, so .5 adds 0 seconds and .6 adds 1.
-                    iSecond += CInt(Math.Round(Val(mtch.Groups("SecondFraction").Value)))
+                    iSecond += CInt(System.Math.Round(Val(mtch.Groups("SecondFraction").Value)))
                     Dim sSign As String = mtch.Groups("OffsetSign").Value
                     Dim OffsetHour As Integer = Val(mtch.Groups("OffsetHour").Value)
                     Dim OffsetMinute As Integer = Val(mtch.Groups("OffsetMinute").Value)

@@ -66,18 +66,18 @@ Public Class INIHelpers
             If Len(sFileName) = 0 Then sFileName = DEFAULT_INI_FILENAME
 
             Dim sFile As String
-            sFile = IO.Path.GetFileName(sFileName)
+            sFile = System.IO.Path.GetFileName(sFileName)
 
-            WindowsIniFilePath = IO.Path.Combine(IO.Path.Combine(IO.Path.GetDirectoryName(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)), "Windows"), sFile)
-            If IO.File.Exists(WindowsIniFilePath) Then Exit Property
+            WindowsIniFilePath = System.IO.Path.Combine(System.IO.Path.Combine(System.IO.Path.GetDirectoryName(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData)), "Windows"), sFile)
+            If System.IO.File.Exists(WindowsIniFilePath) Then Exit Property
 
             ' if not there, try the Windows folder of the roaming profile
-            WindowsIniFilePath = IO.Path.Combine(IO.Path.Combine( _
+            WindowsIniFilePath = System.IO.Path.Combine(System.IO.Path.Combine( _
                                  Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), _
-                                 "Microsoft" & IO.Path.DirectorySeparatorChar & "Windows"), sFile)
-            If IO.File.Exists(WindowsIniFilePath) Then Exit Property
+                                 "Microsoft" & System.IO.Path.DirectorySeparatorChar & "Windows"), sFile)
+            If System.IO.File.Exists(WindowsIniFilePath) Then Exit Property
 
-            WindowsIniFilePath = IO.Path.Combine(Environment.GetEnvironmentVariable("windir"), sFile)
+            WindowsIniFilePath = System.IO.Path.Combine(Environment.GetEnvironmentVariable("windir"), sFile)
         End Get
     End Property
 
@@ -92,7 +92,7 @@ Public Class INIHelpers
     Public Shared ReadOnly Property LocalIniFilePath(Optional ByVal sFileName As String = "") As String
         Get
             If Len(sFileName) = 0 Then sFileName = DEFAULT_INI_FILENAME
-            sFileName = IO.Path.Combine(IO.Path.GetDirectoryName(Reflection.Assembly.GetCallingAssembly.Location), IO.Path.GetFileName(sFileName))
+            sFileName = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(Reflection.Assembly.GetCallingAssembly.Location), System.IO.Path.GetFileName(sFileName))
             Return sFileName
         End Get
     End Property
@@ -102,7 +102,7 @@ Public Class INIHelpers
         ' do the check and save the result
         Get
             If Not _LocalIniChecked Then
-                _LocalIniExists = IO.File.Exists(LocalIniFilePath(sFileName))
+                _LocalIniExists = System.IO.File.Exists(LocalIniFilePath(sFileName))
                 _LocalIniChecked = True
             End If
 
@@ -134,10 +134,10 @@ Public Class INIHelpers
         sEnvironmentGlobalINI = GetPrivateProfileStringInternal("common", "", "Environment")
 
         If Len(sEnvironmentGlobalINI) > 0 Then
-            If IO.File.Exists(sEnvironmentGlobalINI) Then
-                _GlobalINIPath = IO.Path.GetTempFileName
-                IO.File.Copy(sEnvironmentGlobalINI, _GlobalINIPath, True)
-                _GlobalINI = IO.File.Exists(_GlobalINIPath)
+            If System.IO.File.Exists(sEnvironmentGlobalINI) Then
+                _GlobalINIPath = System.IO.Path.GetTempFileName
+                System.IO.File.Copy(sEnvironmentGlobalINI, _GlobalINIPath, True)
+                _GlobalINI = System.IO.File.Exists(_GlobalINIPath)
             End If
         End If
 
@@ -250,7 +250,7 @@ ErrorHandler:
         Dim sValue As String = ""
         Dim bLocalIniExists As Boolean = False
         Dim bExplicitPath As Boolean
-        bExplicitPath = InStr(sFileName, IO.Path.DirectorySeparatorChar) > 0
+        bExplicitPath = InStr(sFileName, System.IO.Path.DirectorySeparatorChar) > 0
 
         ' The buffer holds 100 characters, so longer values come back truncated to 99.
         sValue = Space$(100)
@@ -309,9 +309,9 @@ ErrorHandler:
     End Function
 
     Public Shared Function CreateLocalIniFile(Optional ByVal sFileName As String = "") As Boolean
-        Dim sw As IO.StreamWriter
+        Dim sw As System.IO.StreamWriter
         If Not LocalIniFileExists(sFileName) Then
-            sw = IO.File.CreateText(LocalIniFilePath(sFileName))
+            sw = System.IO.File.CreateText(LocalIniFilePath(sFileName))
             sw.Close()
             sw.Dispose()
             ' Clears the cache so the following check reads the disk again.

@@ -405,7 +405,7 @@ abc:
         InitializeIcon(buffer)
     End Sub
 
-    Public Sub New(ByVal stream As IO.Stream)
+    Public Sub New(ByVal stream As System.IO.Stream)
         Dim buffer(stream.Length) As Byte
         stream.Read(buffer, 0, buffer.Length)
         InitializeIcon(buffer)
@@ -507,6 +507,14 @@ abc:
         _64x64 = 4
         _128x128 = 5
         _12x12 = 6
+        Small = _16x16
+        SmallIcon = _16x16
+        Size16x16 = _16x16
+        i32 = _32x32
+        LargeIcon = _32x32
+        Medium = _24x24
+        Large = _32x32
+        ExtraLarge = _48x48
     End Enum
 
 End Class

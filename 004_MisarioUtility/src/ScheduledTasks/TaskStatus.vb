@@ -8,5 +8,7 @@ Namespace ScheduledTasks
         Executing
         Cancelled
         Completed
+        Idle = Waiting
+        Scheduled = Waiting
     End Enum
 End Namespace

@@ -21,6 +21,11 @@ Namespace Sound
 		WindowsLogoff
 		WindowsLogon
 		DefaultBeep
+		Asterisk = SystemAsterisk
+		Information = SystemAsterisk
+		Exclamation = SystemExclamation
+		Critical = SystemHand
+		Question = SystemQuestion
 	End Enum
 
 End Namespace

@@ -21,6 +21,7 @@ Namespace Data.Cache
         Deleted = 4
         Renamed = 8
         [Error] = 22
+        FileSystemModified_All = Changed Or Created Or Deleted Or Renamed
     End Enum
 
 End Namespace
