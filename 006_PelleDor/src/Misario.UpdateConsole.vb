@@ -247,19 +247,19 @@ Partial Public Class frmMain
             ' raises its modal box on each ShowMe, after the form is already visible. Statuses
             ' not listed show nothing.
             Select Case _Manager.GetStatus(True)
-                Case enumUpdateManagerStatus.InvalidPathAndSecurityToken
+                Case enumUpdateManagerStatus.ConfigurationFileInaccessible
                     MsgBox("The " & _AppName & " cannot access a required configuration file at the path " & _Manager.ConfigurationFilePath & ".  Please ensure the path and file both exist and are accessible from this computer.  The application must be restarted once this issue is corrected.", MsgBoxStyle.Critical, _AppName)
                 Case enumUpdateManagerStatus.NotEnrolled
                     MsgBox("The " & _AppName & " has not been properly enrolled or your enrollment information cannot be verified.", MsgBoxStyle.Exclamation, _AppName)
-                Case enumUpdateManagerStatus.SecurityTokenInvalid
+                Case enumUpdateManagerStatus.InvalidSecurityToken
                     MsgBox("The " & _AppName & " has not been properly enrolled or your installation contains an invalid security token.  Please contact Support for assistance.", MsgBoxStyle.Exclamation, _AppName)
-                Case enumUpdateManagerStatus.InsufficientDataAndSecurityTokenInvalid
+                Case enumUpdateManagerStatus.NotEnrolledNoInternet
                     MsgBox("The " & _AppName & " has not been properly enrolled, your installation contains an invalid security token, or your enrollment information cannot be verified.  To fix this issue, the " & _AppName & " must connect to the internet, but is currently having difficulty doing so on this computer.  Please verify that you have an active and working internet connection.", MsgBoxStyle.Exclamation, _AppName)
-                Case enumUpdateManagerStatus.InsufficientData
+                Case enumUpdateManagerStatus.CustomerDataUnavailable
                     MsgBox("The " & _AppName & " is not able to retrieve data critical for proper function.  Please contact support for assistance with this issue.", MsgBoxStyle.Exclamation, _AppName)
-                Case enumUpdateManagerStatus.InsufficientDataNoInternet
+                Case enumUpdateManagerStatus.CustomerDataUnavailableNoInternet
                     MsgBox("The " & _AppName & " must connect to the internet, but is currently having difficulty doing so on this computer.  Please verify that you have an active and working internet connection.", MsgBoxStyle.Exclamation, _AppName)
-                Case enumUpdateManagerStatus.InvalidEnrollmentInv2Status
+                Case enumUpdateManagerStatus.InvalidEnrollment
                     MsgBox("The " & _AppName & " has detected invalid enrollment information on this system.  Please contact support for assistance with this issue.", MsgBoxStyle.Critical, _AppName)
             End Select
 
@@ -422,9 +422,9 @@ Partial Public Class frmMain
                 Me.DisablePendingUpdatesUI()
                 ' Support mode chooses a different install type for the same request.
                 If Globals.SupportMode Then
-                    _Manager.InstallUpdates(enumInstallType.InstallAllSupport)
+                    _Manager.InstallUpdates(enumInstallType.Manual_Support)
                 Else
-                    _Manager.InstallUpdates(enumInstallType.InstallAll)
+                    _Manager.InstallUpdates(enumInstallType.Manual)
                 End If
             End If
         Catch ex As Exception

@@ -17,7 +17,7 @@ Public Class ScheduledInstallerReminderTaskTickler
     Public ReadOnly Property FilePath() As String
         Get
             ' The file name is fixed, so at most one reminder is saved and each save replaces it.
-            Return Path.Combine(IniSettings.LocalTicklerPath, "ScheduledInstallerReminderTask.xml")
+            Return Path.Combine(Globals.IniSettings.LocalTicklerPath, "ScheduledInstallerReminderTask.xml")
         End Get
     End Property
 

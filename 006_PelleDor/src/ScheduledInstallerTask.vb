@@ -10,7 +10,7 @@ Public Class ScheduledInstallerTask
     ''' Runs when the schedule comes due and installs with the AfterDelay install type.
     ''' </summary>
     Protected Overrides Sub OnExecute()
-        _Manager.InstallUpdates(enumInstallType.AfterDelay)
+        _Manager.InstallUpdates(enumInstallType.Automatic)
     End Sub
 
     Public Sub New(sName As String, dtSchedule As Date, mgr As UpdateManager)

@@ -18,7 +18,7 @@ Public Class ScheduledInstallerTaskTickler
         Get
             ' The file name is fixed, so at most one install schedule is saved and each save
             ' replaces it.
-            Return Path.Combine(IniSettings.LocalTicklerPath, "ScheduledInstallerTask.xml")
+            Return Path.Combine(Globals.IniSettings.LocalTicklerPath, "ScheduledInstallerTask.xml")
         End Get
     End Property
 

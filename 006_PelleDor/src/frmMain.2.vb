@@ -53,18 +53,11 @@ Partial Public Class frmMain
     Private _CurrentState As enumServiceState = enumServiceState.Unknown
     Private _AppName As String = My.Application.Info.ProductName
     Private _IsLoading As Boolean = True
-    ''' <summary>
-    ''' Fires every 15 seconds and repeats (AutoReset is set True during setup).
-    ''' </summary>
-    Private _DownloadTimer As New Timers.Timer(15000)
     Private _PercentComplete As Integer = 0
     Private _RegistrationChecked As Boolean = False
     Private _NewAdminPasswordHash As String = ""
-    Private _InstallWorker As New BackgroundWorker
-    Private _RefreshComputerDataWorker As New BackgroundWorker
     Private _PastDueInstallerTaskHandled As Boolean = False
     Private _PastDueInstallerReminderTaskHandled As Boolean = False
-    Private _Notifier As New ctlTaskBarNotifier
     Private _ReadyToInstallNotificationShown As Boolean = False
     ''' <summary>
     ''' Fires every 5 seconds. It repeats once setup sets AutoReset.
@@ -563,8 +556,6 @@ Partial Public Class frmMain
 #End Region
 
 #Region " Delegate Declarations "
-
-    Private Delegate Sub CreateTrayIconDelegate()
 
     ''' <summary>
     ''' Always runs on the UI thread. Calls from other threads block in Invoke until it

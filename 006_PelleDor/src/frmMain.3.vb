@@ -31,7 +31,6 @@ Partial Public Class frmMain
     ''' UpdateDownloadStatus and UpdateDownloadStatusDelegate let a poll from any thread be
     ''' re-posted to the UI thread; each call rebuilds the download state from scratch.
     ''' </summary>
-    Private Delegate Sub UpdateDownloadStatusDelegate()
     Private Sub UpdateDownloadStatus()
 
         Try
@@ -220,7 +219,6 @@ Partial Public Class frmMain
         End Try
     End Sub
 
-    Private Delegate Sub LoadFormDelegate()
     Public Sub LoadForm()
         ' A Static local keeps its value between calls, so this is True only until the first load
         ' completes its main steps.
@@ -295,7 +293,6 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Delegate Function LoadHistoryDelegate() As Boolean
     Private Function LoadHistory() As Boolean
 
         Try
@@ -372,7 +369,7 @@ Partial Public Class frmMain
                 End If
 
                 'Col 3: Installed and [Status]
-                If item.Status = enumUpdateStatus.Incomplete Then
+                If item.Status = enumUpdateStatus.Installed_and_Incomplete Then
                     lvi.SubItems.Add("Incomplete")
                 Else
                     If NullHandler.IsNullDate(item.DateInstalled) Then
@@ -572,7 +569,6 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Delegate Sub EnableDisableSettingsUIDelegate()
     Private Sub EnableDisableSettingsUI()
 
 

@@ -59,8 +59,6 @@ Partial Public Class frmMain
     End Sub
 
 
-    Private Delegate Sub SupportModeOnOffDelegate(ByVal bOn As Boolean)
-
     Private Sub SupportModeOnOff(ByVal bOn As Boolean)
         Try
             ' InvokeRequired reports False while no handle exists, so the handle is created first.
@@ -137,13 +135,13 @@ Partial Public Class frmMain
             If _CurrentInstallerReminderTask Is Nothing Then
                 If _DatabaseSettings IsNot Nothing AndAlso _DatabaseSettings.InstallType = enumAutoManualInstall.Manual AndAlso lvReadyToInstall.Items.Count > 0 Then
                     Select Case _DatabaseSettings.ManualReminderPeriod
-                        Case enumReminderPeriod.EveryMinute
+                        Case enumReminderPeriod.Minute
                             'set a task to run in a minute
                             scheduleDate = timeNow.AddSeconds(-timeNow.Second)
                             If scheduleDate <= timeNow Then
                                 scheduleDate = scheduleDate.AddMinutes(1)
                             End If
-                        Case enumReminderPeriod.EveryFifteenMinutes
+                        Case enumReminderPeriod.FifteenMinutes
                             scheduleDate = timeNow.AddSeconds(-timeNow.Second)
                             ' DEFAULT_DOWNLOAD_TIMER_SECS is used here as the 15-minute boundary,
                             ' so changing that constant also moves these quarter-hour slots.
@@ -161,7 +159,7 @@ Partial Public Class frmMain
                             If scheduleDate <= timeNow Then
                                 scheduleDate = scheduleDate.AddMinutes(15)
                             End If
-                        Case enumReminderPeriod.EveryHalfHour
+                        Case enumReminderPeriod.ThirtyMinutes
                             scheduleDate = timeNow.AddSeconds(-timeNow.Second)
                             If scheduleDate.Minute < 30 Then
                                 scheduleDate = scheduleDate.AddMinutes(-scheduleDate.Minute)
@@ -171,7 +169,7 @@ Partial Public Class frmMain
                             If scheduleDate <= timeNow Then
                                 scheduleDate = scheduleDate.AddMinutes(30)
                             End If
-                        Case enumReminderPeriod.Hourly
+                        Case enumReminderPeriod.Hour
                             newTime = timeNow.AddSeconds(-timeNow.Second)
                             ' The top of the hour is never later than timeNow, so the result is
                             ' always the next hour. For example, 10:07 gives 11:00.
@@ -179,7 +177,7 @@ Partial Public Class frmMain
                             If scheduleDate <= timeNow Then
                                 scheduleDate = scheduleDate.AddHours(1)
                             End If
-                        Case enumReminderPeriod.Daily
+                        Case enumReminderPeriod.Day
                             newTime = timeNow.AddSeconds(-timeNow.Second)
                             newTime = newTime.AddMinutes(-timeNow.Minute)
                             ' Midnight today is always passed, so the reminder falls at the next
@@ -188,7 +186,7 @@ Partial Public Class frmMain
                             If scheduleDate <= timeNow Then
                                 scheduleDate = scheduleDate.AddDays(1)
                             End If
-                        Case enumReminderPeriod.Weekly
+                        Case enumReminderPeriod.Week
                             newTime = timeNow.AddSeconds(-timeNow.Second)
                             newTime = newTime.AddMinutes(-timeNow.Minute)
                             scheduleDate = newTime.AddHours(-timeNow.Hour)
@@ -199,7 +197,7 @@ Partial Public Class frmMain
                             If scheduleDate <= timeNow Then
                                 scheduleDate = scheduleDate.AddDays(7)
                             End If
-                        Case enumReminderPeriod.Monthly
+                        Case enumReminderPeriod.Month
                             ' This drops the time of day. The 1st at midnight is never later than
                             ' now, so the result is always the 1st of next month.
                             scheduleDate = New DateTime(timeNow.Year, timeNow.Month, 1)
@@ -301,9 +299,8 @@ Partial Public Class frmMain
             ' pending at a time. _CurrentInstallerTask must be cleared before a new one can be
             ' scheduled.
             If _CurrentInstallerTask Is Nothing AndAlso WTS.IsConsoleSession Then
-                If _DatabaseSettings IsNot Nothing AndAlso _DatabaseSettings.InstallType = enumAutoManualInstall.Auto Then
+                If _DatabaseSettings IsNot Nothing AndAlso _DatabaseSettings.InstallType = enumAutoManualInstall.Automatic Then
                     Select Case _DatabaseSettings.AutoPeriod
-                        Case enumAutoPeriod.None
                         Case enumAutoPeriod.DailyWeekly
                             'schedule next day/weekly time
                             Dim schedules As New List(Of DateTime)
@@ -339,9 +336,9 @@ Partial Public Class frmMain
                         Case enumAutoPeriod.Monthly
                             'schedule next month time
                             Select Case _DatabaseSettings.AutoMonthlyType
-                                Case enumMonthlyType.DayOfMonth
+                                Case enumMonthlyType.OnThisDay
                                     scheduleDate = GetNextOccurrenceOfMonthDay(_DatabaseSettings.AutoMonthlyDay, _DatabaseSettings.AutoInstallTime)
-                                Case enumMonthlyType.DayInstance
+                                Case enumMonthlyType.OnThisInstance
                                     Dim actualDayOfWeek As DayOfWeek
                                     Select Case _DatabaseSettings.AutoMonthlyDayOfWeek
                                         Case enumDaysOfWeek.Sunday
@@ -362,7 +359,7 @@ Partial Public Class frmMain
                                     scheduleDate = GetNextOccurrenceOfMonthInstance(actualDayOfWeek, _DatabaseSettings.AutoMonthlyDayInstance, _DatabaseSettings.AutoInstallTime)
                                 Case Else
                             End Select
-                        Case enumAutoPeriod.LoginScheduled
+                        Case enumAutoPeriod.AtLogon
                         Case Else
                     End Select
                 End If
@@ -420,8 +417,6 @@ Partial Public Class frmMain
         End Try
     End Sub
 
-    Private Delegate Sub UpdateNextAutoInstallDateTextDelegate()
-
     Private Sub UpdateNextAutoInstallDateText()
         Try
             If Not Me.IsHandleCreated Then Me.CreateHandle()
@@ -433,9 +428,8 @@ Partial Public Class frmMain
                 ' them. LoginScheduled shows text even when no task exists.
                 txtNextAutoInstallDate.Text = ""
                 pnlScheduledTime.Visible = False
-                If _DatabaseSettings IsNot Nothing AndAlso _DatabaseSettings.InstallType = enumAutoManualInstall.Auto AndAlso WTS.IsConsoleSession Then
+                If _DatabaseSettings IsNot Nothing AndAlso _DatabaseSettings.InstallType = enumAutoManualInstall.Automatic AndAlso WTS.IsConsoleSession Then
                     Select Case _DatabaseSettings.AutoPeriod
-                        Case enumAutoPeriod.None
                         Case enumAutoPeriod.DailyWeekly
                             If _CurrentInstallerTask IsNot Nothing Then
                                 txtNextAutoInstallDate.Text = _CurrentInstallerTask.ScheduleDate.ToLongDateString & " at " & _CurrentInstallerTask.ScheduleDate.ToLongTimeString
@@ -446,7 +440,7 @@ Partial Public Class frmMain
                                 txtNextAutoInstallDate.Text = _CurrentInstallerTask.ScheduleDate.ToLongDateString & " at " & _CurrentInstallerTask.ScheduleDate.ToLongTimeString
                                 pnlScheduledTime.Visible = True
                             End If
-                        Case enumAutoPeriod.LoginScheduled
+                        Case enumAutoPeriod.AtLogon
                             txtNextAutoInstallDate.Text = "Next system login"
                             pnlScheduledTime.Visible = True
                         Case Else
@@ -606,8 +600,8 @@ Partial Public Class frmMain
                 Case enumMonthlyDayInstance.Third
                     returnDate = days(2)
 
-                Case enumMonthlyDayInstance.Fourth
-                    ' Fourth maps to the last occurrence in the list, so in a month with five of
+                Case enumMonthlyDayInstance.Last
+                    ' Last maps to the last occurrence in the list, so in a month with five of
                     ' that weekday it returns the fifth. Other instance values leave returnDate at
                     ' its default, DateTime.MinValue.
                     returnDate = days(days.Count - 1)

@@ -50,7 +50,6 @@ Partial Public Class frmMain
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
 
-    Delegate Sub DisposeTrayIconDelegate()
     Private Sub DisposeTrayIcon()
         Try
             Thread.Sleep(150)  'give any icon repaints time (shows ghost icon trouble)
@@ -70,7 +69,6 @@ Partial Public Class frmMain
             ExceptionHandler.HandleException(ex)
         End Try
     End Sub
-    Delegate Sub DisposeDiagnosticsFormDelegate()
     Private Sub DisposeDiagnosticsForm()
         Try
             Thread.Sleep(150)  'give any icon repaints time (shows ghost icon trouble)
@@ -139,7 +137,6 @@ Partial Public Class frmMain
         End Try
     End Sub
 
-    Delegate Function HandleInstallReminderDelegate() As Boolean
     ''' <summary>
     ''' Returns True when nothing is waiting, or when the user chose Install and
     ''' ValidateManualInstall passed. It returns False on cancel, on any other response, on failed
@@ -175,9 +172,9 @@ Partial Public Class frmMain
                 Dim dlgResult As DialogResult = frmReminder.ShowDialog(Owner)
                 If dlgResult = Windows.Forms.DialogResult.OK Then
                     Select Case frmReminder.Response
-                        Case frmInstallReminder.enumInstallResponse.Install
+                        Case frmInstallReminder.enumResponse.InstallNow
                             If ValidateManualInstall() Then
-                                _Manager.InstallUpdates(enumInstallType.Manual_UserRequested)
+                                _Manager.InstallUpdates(enumInstallType.Manual)
                                 ReturnVal = True
                             End If
                     End Select
@@ -285,7 +282,7 @@ Partial Public Class frmMain
             If _DatabaseSettings IsNot Nothing Then     'sometimes no database on install, just wait for service
                 If Not _Blacklisted Then
                     If _DatabaseSettings.InstallType = enumAutoManualInstall.Automatic Then
-                        If _DatabaseSettings.AutoPeriod = enumAutoPeriod.Auto_AtThisTime Then
+                        If _DatabaseSettings.AutoPeriod = enumAutoPeriod.AtSystemStartup Then
                             'schedule a one-time installer task aprox n minutes after the Console is started.
                             Dim LoadDate As DateTime = DateNow().AddMinutes(2)
 
@@ -470,9 +467,9 @@ Partial Public Class frmMain
             ' Support mode installs are tagged Manual_SupportForced; all others are
             ' Manual_UserRequested.
             If SupportMode Then
-                _Manager.InstallUpdate(up, enumInstallType.Manual_SupportForced)
+                _Manager.InstallUpdate(up, enumInstallType.Manual_Support)
             Else
-                _Manager.InstallUpdate(up, enumInstallType.Manual_UserRequested)
+                _Manager.InstallUpdate(up, enumInstallType.Manual)
             End If
         Catch ex As Exception
             ExceptionHandler.HandleException(ex)

@@ -19,10 +19,6 @@ Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
     Implements ISingleInstanceForm
 
-    Private Declare Function FindWindow Lib "user32" Alias "FindWindowA" (ByVal lpClassName As String, ByVal lpWindowName As String) As IntPtr
-
-    Private Declare Function FindWindowEx Lib "user32" Alias "FindWindowExA" (ByVal hWnd1 As IntPtr, ByVal hWnd2 As IntPtr, ByVal lpsz1 As String, ByVal lpsz2 As String) As IntPtr
-
     'Required by the Windows Form Designer
 
     Private Sub pbStatusIcon_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pbStatusIcon.Click
@@ -107,7 +103,7 @@ Partial Public Class frmMain
                 ' Each row's Tag must hold an UpdateHistoryItem; any other Tag makes DirectCast
                 ' throw, which the handler below reports.
                 Dim hist As UpdateHistoryItem = DirectCast(lvUpdateHistory.SelectedItems(0).Tag, UpdateHistoryItem)
-                miReinstallNow.Visible = hist.Status = enumUpdateStatus.ManuallyInstalled
+                miReinstallNow.Visible = hist.Status = enumUpdateStatus.Installed_but_Not_By_DUS
                 ' Release notes need both stored documentation and a live connection.
                 miInstalledReleaseNotes.Visible = hist.HasDocumentation AndAlso IsOnline()
             End If

@@ -59,17 +59,17 @@ Partial Public Class frmMain
     ''' System.Timers.Timer raises Elapsed on a thread-pool thread unless SynchronizingObject is
     ''' set. Any handler that touches controls or the tray icon must marshal back with Invoke.
     ''' </summary>
-    Private WithEvents _DownloadTimer As Timers.Timer
+    Private WithEvents _DownloadTimer As New Timers.Timer(15000)
     ''' <summary>
     ''' DoWork runs on a background thread. RunWorkerCompleted is raised on the starting thread
     ''' when that thread has a synchronization context, such as the UI thread. Calling
     ''' RunWorkerAsync again while IsBusy is True throws InvalidOperationException.
     ''' </summary>
-    Private WithEvents _InstallWorker As System.ComponentModel.BackgroundWorker
+    Private WithEvents _InstallWorker As New System.ComponentModel.BackgroundWorker
     ''' <summary>
     ''' The same single-run rule applies here: a second RunWorkerAsync before completion throws.
     ''' </summary>
-    Private WithEvents _RefreshComputerDataWorker As System.ComponentModel.BackgroundWorker
+    Private WithEvents _RefreshComputerDataWorker As New System.ComponentModel.BackgroundWorker
     ''' <summary>
     ''' Stores the scheduled installer task that is due for a reminder
     ''' </summary>
@@ -82,7 +82,7 @@ Partial Public Class frmMain
 #End Region
 
 #Region "Taskbar Notifier/Balloon Tips"
-    Private WithEvents _Notifier As ctlTaskBarNotifier
+    Private WithEvents _Notifier As New ctlTaskBarNotifier
 #End Region
 
     Private _Ellipsoid As IControlAnimator
