@@ -26,6 +26,24 @@ Public Enum BG_JOB_TYPE
     BG_JOB_TYPE_DOWNLOAD = 0
 End Enum
 
+Public Enum BG_JOB_PRIORITY
+    BG_JOB_PRIORITY_FOREGROUND = 0
+    BG_JOB_PRIORITY_HIGH = 1
+    BG_JOB_PRIORITY_NORMAL = 2
+    BG_JOB_PRIORITY_LOW = 3
+End Enum
+
+Public Enum BG_ERROR_CONTEXT
+    BG_ERROR_CONTEXT_NONE = 0
+    BG_ERROR_CONTEXT_UNKNOWN = 1
+    BG_ERROR_CONTEXT_GENERAL_QUEUE_MANAGER = 2
+    BG_ERROR_CONTEXT_QUEUE_MANAGER_NOTIFICATION = 3
+    BG_ERROR_CONTEXT_LOCAL_FILE = 4
+    BG_ERROR_CONTEXT_REMOTE_FILE = 5
+    BG_ERROR_CONTEXT_GENERAL_TRANSPORT = 6
+    BG_ERROR_CONTEXT_REMOTE_APPLICATION = 7
+End Enum
+
 #End Region
 
 #Region "Interop Interfaces"
@@ -38,9 +56,6 @@ End Enum
 Public Class BackgroundCopyManager
 End Class
 
-''' <summary>
-''' Slots named _VtblGap{n}_{count} stand for native methods that are never called from here.
-''' </summary>
 <ComImport()>
 <Guid("5CE34C0D-0DC9-4C1F-897C-DAA1B78CEE7C")>
 <InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
@@ -67,8 +82,9 @@ End Interface
 <InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
 Public Interface IBackgroundCopyJob
 
-    ''' <summary>AddFileSet.</summary>
-    Sub _VtblGap1_1()
+    Sub AddFileSet(
+        <MarshalAs(UnmanagedType.U4)> ByVal cFileCount As UInt32,
+        <MarshalAs(UnmanagedType.LPArray, SizeParamIndex:=0)> ByVal pFileSet() As _BG_FILE_INFO)
 
     Sub AddFile(
         <MarshalAs(UnmanagedType.LPWStr)> ByVal RemoteUrl As String,
@@ -98,8 +114,8 @@ Public Interface IBackgroundCopyJob
     Sub GetError(
         <MarshalAs(UnmanagedType.Interface)> ByRef ppError As IBackgroundCopyError)
 
-    ''' <summary>GetOwner.</summary>
-    Sub _VtblGap2_1()
+    Sub GetOwner(
+        <MarshalAs(UnmanagedType.LPWStr)> ByRef pVal As String)
 
     Sub SetDisplayName(
         <MarshalAs(UnmanagedType.LPWStr)> ByVal Val As String)
@@ -113,11 +129,33 @@ Public Interface IBackgroundCopyJob
     Sub GetDescription(
         <MarshalAs(UnmanagedType.LPWStr)> ByRef pVal As String)
 
-    ''' <summary>
-    ''' Set/GetPriority, Set/GetNotifyFlags, Set/GetNotifyInterface, Set/GetMinimumRetryDelay and
-    ''' Set/GetNoProgressTimeout.
-    ''' </summary>
-    Sub _VtblGap3_10()
+    Sub SetPriority(ByVal Val As BG_JOB_PRIORITY)
+
+    Sub GetPriority(ByRef pVal As BG_JOB_PRIORITY)
+
+    Sub SetNotifyFlags(
+        <MarshalAs(UnmanagedType.U4)> ByVal Val As UInt32)
+
+    Sub GetNotifyFlags(
+        <MarshalAs(UnmanagedType.U4)> ByRef pVal As UInt32)
+
+    Sub SetNotifyInterface(
+        <MarshalAs(UnmanagedType.IUnknown)> ByVal Val As Object)
+
+    Sub GetNotifyInterface(
+        <MarshalAs(UnmanagedType.IUnknown)> ByRef pVal As Object)
+
+    Sub SetMinimumRetryDelay(
+        <MarshalAs(UnmanagedType.U4)> ByVal Seconds As UInt32)
+
+    Sub GetMinimumRetryDelay(
+        <MarshalAs(UnmanagedType.U4)> ByRef Seconds As UInt32)
+
+    Sub SetNoProgressTimeout(
+        <MarshalAs(UnmanagedType.U4)> ByVal Seconds As UInt32)
+
+    Sub GetNoProgressTimeout(
+        <MarshalAs(UnmanagedType.U4)> ByRef Seconds As UInt32)
 
     Sub GetErrorCount(
         <MarshalAs(UnmanagedType.U4)> ByRef Errors As UInt32)
@@ -159,8 +197,12 @@ End Interface
 <InterfaceType(ComInterfaceType.InterfaceIsIUnknown)>
 Public Interface IBackgroundCopyError
 
-    ''' <summary>GetError and GetFile.</summary>
-    Sub _VtblGap1_2()
+    Sub GetError(
+        ByRef pContext As BG_ERROR_CONTEXT,
+        <MarshalAs(UnmanagedType.Error)> ByRef pCode As Int32)
+
+    Sub GetFile(
+        <MarshalAs(UnmanagedType.Interface)> ByRef pVal As IBackgroundCopyFile)
 
     ''' <summary>
     ''' LanguageId is a LANGID; the text comes back in that language where the service has it.
