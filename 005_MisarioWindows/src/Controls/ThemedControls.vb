@@ -111,31 +111,31 @@ Namespace Controls
                 ' mapped Top/Left to Near, Middle/Center to Center and Bottom/Right to Far. All
                 ' nine ContentAlignment values are covered.
                 Select Case TextAlign
-                    Case ContentAlignment.BottomCenter
+                    Case System.Drawing.ContentAlignment.BottomCenter
                         _StringFormat.LineAlignment = StringAlignment.Far
                         _StringFormat.Alignment = StringAlignment.Center
-                    Case ContentAlignment.BottomLeft
+                    Case System.Drawing.ContentAlignment.BottomLeft
                         _StringFormat.LineAlignment = StringAlignment.Far
                         _StringFormat.Alignment = StringAlignment.Near
-                    Case ContentAlignment.BottomRight
+                    Case System.Drawing.ContentAlignment.BottomRight
                         _StringFormat.LineAlignment = StringAlignment.Far
                         _StringFormat.Alignment = StringAlignment.Far
-                    Case ContentAlignment.MiddleCenter
+                    Case System.Drawing.ContentAlignment.MiddleCenter
                         _StringFormat.LineAlignment = StringAlignment.Center
                         _StringFormat.Alignment = StringAlignment.Center
-                    Case ContentAlignment.MiddleLeft
+                    Case System.Drawing.ContentAlignment.MiddleLeft
                         _StringFormat.LineAlignment = StringAlignment.Center
                         _StringFormat.Alignment = StringAlignment.Near
-                    Case ContentAlignment.MiddleRight
+                    Case System.Drawing.ContentAlignment.MiddleRight
                         _StringFormat.LineAlignment = StringAlignment.Center
                         _StringFormat.Alignment = StringAlignment.Far
-                    Case ContentAlignment.TopCenter
+                    Case System.Drawing.ContentAlignment.TopCenter
                         _StringFormat.LineAlignment = StringAlignment.Near
                         _StringFormat.Alignment = StringAlignment.Center
-                    Case ContentAlignment.TopLeft
+                    Case System.Drawing.ContentAlignment.TopLeft
                         _StringFormat.LineAlignment = StringAlignment.Near
                         _StringFormat.Alignment = StringAlignment.Near
-                    Case ContentAlignment.TopRight
+                    Case System.Drawing.ContentAlignment.TopRight
                         _StringFormat.LineAlignment = StringAlignment.Near
                         _StringFormat.Alignment = StringAlignment.Far
                 End Select

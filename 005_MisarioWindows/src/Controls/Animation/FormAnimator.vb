@@ -121,8 +121,8 @@ Namespace Controls.Animation
 
 					' Speeds under one pixel per frame snap to zero so the form comes to rest
 					' instead of creeping.
-					If Math.Abs(_XVelocity) < 1.0 Then _XVelocity = 0.0!
-					If Math.Abs(_YVelocity) < 1.0 Then _YVelocity = 0.0!
+					If System.Math.Abs(_XVelocity) < 1.0 Then _XVelocity = 0.0!
+					If System.Math.Abs(_YVelocity) < 1.0 Then _YVelocity = 0.0!
 
 					_Form.Location = Point.Round(newLocation)
 				End If

@@ -198,9 +198,9 @@ Public Class WaterEffect
                 For yy = -radius To radius
                     ' The last row and column are excluded, but row and column 0 can be written.
                     If x + xx >= 0 AndAlso x + xx < _WaveWidth - 1 AndAlso y + yy >= 0 AndAlso y + yy < _WaveHeight - 1 Then
-                        rsqr = Math.Sqrt(xx * xx + yy * yy)
+                        rsqr = System.Math.Sqrt(xx * xx + yy * yy)
                         If rsqr < radius Then
-                            _Waves(x + xx, y + yy, _ActiveBuffer) = CType(Math.Cos(rsqr * Math.PI / radius) * height, Int16)
+                            _Waves(x + xx, y + yy, _ActiveBuffer) = CType(System.Math.Cos(rsqr * System.Math.PI / radius) * height, Int16)
                         End If
                     End If
                 Next

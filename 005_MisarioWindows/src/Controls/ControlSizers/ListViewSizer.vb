@@ -6,7 +6,7 @@ Namespace Controls.ControlSizers
         Inherits ControlSizer
 
         Private _OriginalColumnWidths As New List(Of Integer)
-        Private _ListView As ListView
+        Private _ListView As System.Windows.Forms.ListView
 
         Protected Overrides Sub OnResize(ByVal scale As System.Drawing.PointF)
 
@@ -20,7 +20,7 @@ Namespace Controls.ControlSizers
 
 #Region "Constructors"
 
-        Public Sub New(ByVal lv As ListView, ByVal bMaintainAspectRatio As Boolean)
+        Public Sub New(ByVal lv As System.Windows.Forms.ListView, ByVal bMaintainAspectRatio As Boolean)
             MyBase.New(lv, bMaintainAspectRatio)
 
             'store original column widths

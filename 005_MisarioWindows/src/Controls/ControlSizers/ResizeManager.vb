@@ -42,8 +42,8 @@ Namespace Controls.ControlSizers
             'populate a new control sizer object and properly initialize
             If TypeOf ctl Is Button Then
                 Sizer = New ButtonSizer(CType(ctl, Button), bMaintainAspectRatio)
-            ElseIf TypeOf ctl Is ListView Then
-                Sizer = New ListViewSizer(CType(ctl, ListView), bMaintainAspectRatio)
+            ElseIf TypeOf ctl Is System.Windows.Forms.ListView Then
+                Sizer = New ListViewSizer(CType(ctl, System.Windows.Forms.ListView), bMaintainAspectRatio)
             ElseIf TypeOf ctl Is CheckBox Then
                 Sizer = New CheckBoxSizer(CType(ctl, CheckBox), bMaintainAspectRatio)
             Else
