@@ -38,7 +38,7 @@ Friend Class StandInJob
     End Sub
 
     Private Sub StartWorker()
-        If _Worker IsNot Nothing AndAlso _Worker.IsAlive Then _Worker.Join()
+        If _Worker IsNot Nothing AndAlso _Worker.IsAlive Then Return
         _Stop = False
         _Worker = New Threading.Thread(AddressOf Transfer) With {.IsBackground = True}
         _Worker.Start()
