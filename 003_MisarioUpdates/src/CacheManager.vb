@@ -213,7 +213,7 @@ Friend Class CacheManager : Inherits CacheBase(Of enumCacheTable, CacheDataWrapp
     Protected Function SaveCacheItemToFile(ByVal item As CacheItem) As Boolean
         Try
 
-            If IniSettings.SkipFileSecurityChecks OrElse _
+            If Globals.IniSettings.SkipFileSecurityChecks OrElse _
                IOHelpers.EnsureFileAccess(item.FilePath, Globals.SupportMode) Then
 
 
@@ -221,8 +221,8 @@ Friend Class CacheManager : Inherits CacheBase(Of enumCacheTable, CacheDataWrapp
                 ' minutes and 7 days, the next refresh is due 30 minutes after the save and expiry
                 ' comes 7 days after it. When the access check fails, nothing is saved and the
                 ' result is False.
-                item.Expiration = DataHelpers.DateNow.AddDays(IniSettings.CacheMaximumLifetimeDays)
-                item.NextRefreshAttempt = DataHelpers.DateNow.AddMinutes(IniSettings.CacheMinimumLifetimeMinutes)
+                item.Expiration = DataHelpers.DateNow.AddDays(Globals.IniSettings.CacheMaximumLifetimeDays)
+                item.NextRefreshAttempt = DataHelpers.DateNow.AddMinutes(Globals.IniSettings.CacheMinimumLifetimeMinutes)
                 item.HasLoaded = True
 
                 Return SaveSignedObjectToFile(item, item.FilePath)
@@ -272,7 +272,7 @@ Friend Class CacheManager : Inherits CacheBase(Of enumCacheTable, CacheDataWrapp
                         Dim thedata() As CustomerComputer = theSvc.GetCustomerComputers(DPDat.CustomerID)
                         wrapper = New CacheDataWrapper(thedata)
                     Case enumCacheTable.ProductFiles
-                        Dim thedata() As ProductFile = theSvc.GetProductFiles()
+                        Dim thedata() As SpankyWebSvc.ProductFile = theSvc.GetProductFiles()
                         wrapper = New CacheDataWrapper(thedata)
                     Case enumCacheTable.CustomerProductFiles
                         Dim thedata() As CustomerProductFile = theSvc.GetCustomerProductFiles(DPDat.CustomerID)

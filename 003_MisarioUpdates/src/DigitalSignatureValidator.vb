@@ -66,7 +66,7 @@ Public Class DigitalSignatureValidator
 
     Public ReadOnly Property ValidatorFilePath() As String
         Get
-            Return IO.Path.Combine(IniSettings.DigitalSigValidatorPath, IO.Path.GetFileName(_UpdateFilePath) & ".validator.xml")
+            Return System.IO.Path.Combine(Globals.IniSettings.DigitalSigValidatorPath, System.IO.Path.GetFileName(_UpdateFilePath) & ".validator.xml")
         End Get
     End Property
 
@@ -74,28 +74,28 @@ Public Class DigitalSignatureValidator
         Try
             DebugEvent("DigitalSginatureValidator::Validate: " & _UpdateFilePath)
 
-            If Len(_UpdateFilePath) = 0 OrElse Not IO.File.Exists(_UpdateFilePath) Then
+            If Len(_UpdateFilePath) = 0 OrElse Not System.IO.File.Exists(_UpdateFilePath) Then
                 Return False
             End If
 
-            Dim fileinfo As New IO.FileInfo(_UpdateFilePath)
+            Dim fileinfo As New System.IO.FileInfo(_UpdateFilePath)
 
             Dim oValidator As DigitalSignatureValidator
-            If IO.File.Exists(ValidatorFilePath) Then
+            If System.IO.File.Exists(ValidatorFilePath) Then
                 oValidator = GetSignedObjectFromFile(Of DigitalSignatureValidator)(ValidatorFilePath)
 
                 If oValidator Is Nothing Then
                     DebugEvent("DigitalSignatureValidator - could not load signed validator file: " & ValidatorFilePath)
 
                     Try
-                        IO.File.Delete(ValidatorFilePath)
+                        System.IO.File.Delete(ValidatorFilePath)
 
                     Catch ex As Exception
 
                     End Try
 
                 Else
-                    If IO.Path.GetFileName(oValidator.UpdateFilePath) = IO.Path.GetFileName(_UpdateFilePath) Then
+                    If System.IO.Path.GetFileName(oValidator.UpdateFilePath) = System.IO.Path.GetFileName(_UpdateFilePath) Then
                         If fileinfo.CreationTimeUtc.ToString("yyyyMMddHHmmss") = oValidator.UpdateFileCreationDate.ToString("yyyyMMddHHmmss") Then
                             If fileinfo.LastWriteTimeUtc.ToString("yyyyMMddHHmmss") = oValidator.UpdateFileLastModificationDate.ToString("yyyyMMddHHmmss") Then
                                 Return oValidator.LastValidationResult
@@ -105,8 +105,8 @@ Public Class DigitalSignatureValidator
 
                     ' validator does not match file: delete it so we can try again
                     ' Note: log the fact that we deleted the validator: see if we get this and investigate
-                    If IO.Path.GetFileName(oValidator.UpdateFilePath) <> IO.Path.GetFileName(_UpdateFilePath) Then
-                        DebugEvent("DigitalSignatureValidator - UpdateFilePath mismatch: " & IO.Path.GetFileName(oValidator.UpdateFilePath) & " | " & IO.Path.GetFileName(_UpdateFilePath))
+                    If System.IO.Path.GetFileName(oValidator.UpdateFilePath) <> System.IO.Path.GetFileName(_UpdateFilePath) Then
+                        DebugEvent("DigitalSignatureValidator - UpdateFilePath mismatch: " & System.IO.Path.GetFileName(oValidator.UpdateFilePath) & " | " & System.IO.Path.GetFileName(_UpdateFilePath))
                     End If
                     If fileinfo.CreationTimeUtc.ToString("yyyyMMddHHmmss") <> oValidator.UpdateFileCreationDate.ToString("yyyyMMddHHmmss") Then
                         DebugEvent("DigitalSignatureValidator - Creation Date mismatch: " & fileinfo.CreationTimeUtc.ToString & " | " & oValidator.UpdateFileCreationDate.ToString())
@@ -116,7 +116,7 @@ Public Class DigitalSignatureValidator
                     End If
 
                     Try
-                        IO.File.Delete(ValidatorFilePath)
+                        System.IO.File.Delete(ValidatorFilePath)
 
                     Catch ex As Exception
 
@@ -127,12 +127,12 @@ Public Class DigitalSignatureValidator
             _LastValidationResult = False
             _FailureReason = 0
             _ElapsedSeconds = 0
-            If IniSettings.DisableDigitalSignatureVerification Then
+            If Globals.IniSettings.DisableDigitalSignatureVerification Then
                 _LastValidationResult = True
                 DebugEvent("Authenticode::Disabled: " & _UpdateFilePath)
             Else
                 Dim oDetails As Crypto.Authenticode.VerificationDetails2 = Nothing
-                If Crypto.Authenticode.AuthenticodeHelpers.VerifyManaged(_UpdateFilePath, IniSettings.OfflineDigitalSignatureVerification, oDetails) Then
+                If Crypto.Authenticode.AuthenticodeHelpers.VerifyManaged(_UpdateFilePath, Globals.IniSettings.OfflineDigitalSignatureVerification, oDetails) Then
                     If Not (oDetails Is Nothing) Then
 
                         If oDetails.Description.Contains("Misario") OrElse oDetails.Description.Contains("Raltatia") Then
@@ -214,14 +214,14 @@ CreateAndSaveValidator:
             keyBuffer.AppendBytes(&H0)
             keyBuffer.AppendBytes(&H0)
             keyBuffer.AppendBytes(&H0)
-            keyBuffer.AppendBytes(&H0)
-            keyBuffer.AppendBytes(&H0)
-            keyBuffer.AppendBytes(&H0)
-            keyBuffer.AppendBytes(&H0)
-            keyBuffer.AppendBytes(&H0)
-            keyBuffer.AppendBytes(&H0)
-            keyBuffer.AppendBytes(&H0)
-            keyBuffer.AppendBytes(&H0)
+            keyBuffer.AppendBytes(&HFF)
+            keyBuffer.AppendBytes(&HFF)
+            keyBuffer.AppendBytes(&HFF)
+            keyBuffer.AppendBytes(&HFF)
+            keyBuffer.AppendBytes(&HFF)
+            keyBuffer.AppendBytes(&HFF)
+            keyBuffer.AppendBytes(&HFF)
+            keyBuffer.AppendBytes(&HFF)
             _Crypto.Key = keyBuffer
 
         Catch ex As Exception

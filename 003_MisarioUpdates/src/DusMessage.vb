@@ -53,7 +53,7 @@ Public Class Message
         Get
             Dim FileName As String = ""
             FileName = IOHelpers.GetValidFileName(ID.ToUpper)
-            If Len(FileName) > 0 Then FileName = IO.Path.Combine(IniSettings.MessageReceivedPath, FileName & ".xml")
+            If Len(FileName) > 0 Then FileName = IO.Path.Combine(Globals.IniSettings.MessageReceivedPath, FileName & ".xml")
             Return FileName
         End Get
     End Property
@@ -67,7 +67,7 @@ Public Class Message
         Get
             Dim FileName As String = ""
             FileName = IOHelpers.GetValidFileName(ID.ToUpper)
-            If Len(FileName) > 0 Then FileName = IO.Path.Combine(IniSettings.MessageExpiredPath, FileName & ".xml")
+            If Len(FileName) > 0 Then FileName = IO.Path.Combine(Globals.IniSettings.MessageExpiredPath, FileName & ".xml")
             Return FileName
         End Get
     End Property
@@ -421,7 +421,7 @@ Public Class MessageHistoryItem
             Dim s As String = ""
             s = IOHelpers.GetValidFileName(_DusMessageID.ToUpper)
             If DataHelpers.Len(s) > 0 Then
-                s = IO.Path.Combine(IniSettings.MessageHistoryPath, s & ".xml")
+                s = IO.Path.Combine(Globals.IniSettings.MessageHistoryPath, s & ".xml")
             End If
             Return s
         End Get
@@ -521,7 +521,7 @@ Public Class Messages
     Function LoadReceived() As Boolean
         Dim bResult As Boolean = False
         Try
-            Dim ar() As String = Directory.GetFiles(IniSettings.MessageReceivedPath, "*.xml")
+            Dim ar() As String = Directory.GetFiles(Globals.IniSettings.MessageReceivedPath, "*.xml")
             ' Clear runs after the folder is listed. If listing throws, the previous contents
             ' stay and the result is False.
             Clear()

@@ -1,7 +1,6 @@
 Imports System.IO
 Imports System.Security
 Imports System.Security.Cryptography
-Imports System.Security.Cryptography.X509Certificates
 Imports System.Xml
 Imports System.Net
 Imports System.Net.Security
@@ -559,6 +558,7 @@ Public Class Globals
                 Dim buff(1024) As Byte
                 Dim nBytesRead As Int16 = 0
 
+                IOHelpers.EnsureDirectoryExists(Path.GetDirectoryName(_DPDat.FileName), SupportMode)
                 Using str As Stream = thisAssembly.GetManifestResourceStream("Misario.Updates.DP.DAT")
                     Using fs As New FileStream(_DPDat.FileName, FileMode.CreateNew, FileAccess.Write)
 
@@ -596,26 +596,26 @@ Public Class Globals
 
     End Sub
 
-    Private Shared Sub _DataCache_BeginRefreshCacheItem(ByVal sender As Object, ByVal e As Misario.Utility.Data.Cache.CacheBase(Of Misario.Utility.enumCacheTable, Misario.Utility.CacheDataWrapper, Misario.Utility.CacheItem, Misario.Utility.CacheDataFetchParams).CacheOperationEventArgs) Handles _DataCache.BeginRefreshCacheItem
+    Private Shared Sub _DataCache_BeginRefreshCacheItem(ByVal sender As Object, ByVal e As Misario.Utility.Data.Cache.CacheBase(Of Misario.Updates.enumCacheTable, Misario.Updates.CacheDataWrapper, Misario.Updates.CacheItem, Misario.Updates.CacheDataFetchParams).CacheOperationEventArgs) Handles _DataCache.BeginRefreshCacheItem
         DebugEvent(String.Format("BeginRefreshCacheItem: {0}", e.itemID.ToString))
     End Sub
 
-    Private Shared Sub _DataCache_CacheDisabled(ByVal sender As Object, ByVal e As Misario.Utility.Data.Cache.CacheBase(Of Misario.Utility.enumCacheTable, Misario.Utility.CacheDataWrapper, Misario.Utility.CacheItem, Misario.Utility.CacheDataFetchParams).CacheManagerEventArgs) Handles _DataCache.CacheDisabled
+    Private Shared Sub _DataCache_CacheDisabled(ByVal sender As Object, ByVal e As Misario.Utility.Data.Cache.CacheBase(Of Misario.Updates.enumCacheTable, Misario.Updates.CacheDataWrapper, Misario.Updates.CacheItem, Misario.Updates.CacheDataFetchParams).CacheManagerEventArgs) Handles _DataCache.CacheDisabled
         DebugEvent("CacheDisabled")
     End Sub
 
-    Private Shared Sub _DataCache_CacheEnabled(ByVal sender As Object, ByVal e As Misario.Utility.Data.Cache.CacheBase(Of Misario.Utility.enumCacheTable, Misario.Utility.CacheDataWrapper, Misario.Utility.CacheItem, Misario.Utility.CacheDataFetchParams).CacheManagerEventArgs) Handles _DataCache.CacheEnabled
+    Private Shared Sub _DataCache_CacheEnabled(ByVal sender As Object, ByVal e As Misario.Utility.Data.Cache.CacheBase(Of Misario.Updates.enumCacheTable, Misario.Updates.CacheDataWrapper, Misario.Updates.CacheItem, Misario.Updates.CacheDataFetchParams).CacheManagerEventArgs) Handles _DataCache.CacheEnabled
         DebugEvent("CacheEnabled")
     End Sub
 
-    Private Shared Sub _DataCache_EndRefreshCacheItem(ByVal sender As Object, ByVal e As Misario.Utility.Data.Cache.CacheBase(Of Misario.Utility.enumCacheTable, Misario.Utility.CacheDataWrapper, Misario.Utility.CacheItem, Misario.Utility.CacheDataFetchParams).CacheOperationEventArgs) Handles _DataCache.EndRefreshCacheItem
+    Private Shared Sub _DataCache_EndRefreshCacheItem(ByVal sender As Object, ByVal e As Misario.Utility.Data.Cache.CacheBase(Of Misario.Updates.enumCacheTable, Misario.Updates.CacheDataWrapper, Misario.Updates.CacheItem, Misario.Updates.CacheDataFetchParams).CacheOperationEventArgs) Handles _DataCache.EndRefreshCacheItem
         DebugEvent(String.Format("EndRefreshCacheItem: {0}", e.itemID.ToString))
     End Sub
 
-    Private Shared Sub _DataCache_ItemAccessed(ByVal sender As Object, ByVal e As Misario.Utility.Data.Cache.CacheBase(Of Misario.Utility.enumCacheTable, Misario.Utility.CacheDataWrapper, Misario.Utility.CacheItem, Misario.Utility.CacheDataFetchParams).CacheOperationEventArgs) Handles _DataCache.ItemAccessed
+    Private Shared Sub _DataCache_ItemAccessed(ByVal sender As Object, ByVal e As Misario.Utility.Data.Cache.CacheBase(Of Misario.Updates.enumCacheTable, Misario.Updates.CacheDataWrapper, Misario.Updates.CacheItem, Misario.Updates.CacheDataFetchParams).CacheOperationEventArgs) Handles _DataCache.ItemAccessed
     End Sub
 
-    Private Shared Sub _DataCache_TableRefreshed(ByVal sender As Object, ByVal e As Misario.Utility.Data.Cache.CacheBase(Of Misario.Utility.enumCacheTable, Misario.Utility.CacheDataWrapper, Misario.Utility.CacheItem, Misario.Utility.CacheDataFetchParams).CacheOperationEventArgs) Handles _DataCache.ItemRefreshed
+    Private Shared Sub _DataCache_TableRefreshed(ByVal sender As Object, ByVal e As Misario.Utility.Data.Cache.CacheBase(Of Misario.Updates.enumCacheTable, Misario.Updates.CacheDataWrapper, Misario.Updates.CacheItem, Misario.Updates.CacheDataFetchParams).CacheOperationEventArgs) Handles _DataCache.ItemRefreshed
         DebugEvent(String.Format("ItemRefreshed: {0}", e.itemID.ToString))
     End Sub
 

@@ -261,6 +261,8 @@ Public Class UpdateHistoryItem
 #End Region
 
 #Region "New"
+    Public Sub New()
+    End Sub
     Public Sub New(ByVal sFileName As String)
         MyBase.New()
         ' Stored as given, with no check for empty or Nothing.

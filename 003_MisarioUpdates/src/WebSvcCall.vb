@@ -38,7 +38,7 @@ Public Class WebSvcCall
             Else
                 sFileName = IOHelpers.GetValidFileName(_MethodName & "_" & _ComputerName & "_" & Format(_DateTime, "yyyyMMddHHmmss"))
                 If Len(sFileName) > 0 Then
-                    sFileName = Path.Combine(IniSettings.WebServiceCallQueuePath, sFileName & ".xml")
+                    sFileName = Path.Combine(Globals.IniSettings.WebServiceCallQueuePath, sFileName & ".xml")
                 End If
             End If
             Return sFileName

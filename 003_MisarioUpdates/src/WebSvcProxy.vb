@@ -50,13 +50,13 @@ Public Class WebSvcProxy
         Dim proxy As SpankyWebSvc.srvSpanky = Nothing
         Dim bResult As Boolean
         Try
-            Dim sLicenseFileName As String = IniSettings.LicenseFilePath
+            Dim sLicenseFileName As String = Globals.IniSettings.LicenseFilePath
             Dim bytes() As Byte = {}
             If File.Exists(sLicenseFileName) AndAlso Not bForceRefresh Then
                 Dim dtFileLastWrite As DateTime = File.GetLastWriteTime(sLicenseFileName)
                 ' With an interval of 60 and a file written 45 minutes ago, 45 < 60, so the
                 ' method returns True at once.
-                If DateDiff(DateInterval.Minute, dtFileLastWrite, DataHelpers.DateNow) < IniSettings.LicenseRefreshIntervalMinutes Then
+                If DateDiff(DateInterval.Minute, dtFileLastWrite, DataHelpers.DateNow) < Globals.IniSettings.LicenseRefreshIntervalMinutes Then
                     Return True
                 End If
             End If
@@ -225,7 +225,7 @@ Public Class WebSvcProxy
                 Call SetWebSvcCredentials(proxy)
                 ' Customer ID and database server come from local settings, not from
                 ' parameters.
-                proxy.SetCustomerSQLServerVersion(DPDat.CustomerID, IniSettings.DolDBServer, sSQLServerVersion, iDatabaseSizeMB)
+                proxy.SetCustomerSQLServerVersion(DPDat.CustomerID, Globals.IniSettings.DolDBServer, sSQLServerVersion, iDatabaseSizeMB)
                 If Not DataCache Is Nothing Then
                     DataCache(enumCacheTable.CustomerInfo).Expire()
                     GetCacheData(Of Customer)(enumCacheTable.CustomerInfo)

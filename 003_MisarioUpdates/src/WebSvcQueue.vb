@@ -28,12 +28,12 @@ Public Class WebSvcQueue
         Return bResult
     End Function
     Public Shared Sub Flush()
-        Dim sLockPath As String = IniSettings.WebServiceCallQueuePath
+        Dim sLockPath As String = Globals.IniSettings.WebServiceCallQueuePath
         Try
             ' The lock name is the last segment of the queue path, so only one Flush works on
             ' the folder at a time.
             If Locks.SetLock(Path.GetFileNameWithoutExtension(sLockPath), 0) Then
-                Dim arr() As String = Directory.GetFiles(IniSettings.WebServiceCallQueuePath, "*.xml")
+                Dim arr() As String = Directory.GetFiles(Globals.IniSettings.WebServiceCallQueuePath, "*.xml")
                 For Each sCallFile As String In arr
                     Dim oCall As New WebSvcCall
                     ' Execute deletes the file on success or when the call is stale. On
@@ -41,7 +41,7 @@ Public Class WebSvcQueue
                     If oCall.LoadByFileName(sCallFile) Then
                         Call oCall.Execute()
                     Else
-                        If IniSettings.SkipFileSecurityChecks OrElse IOHelpers.EnsureFileAccess(sCallFile, SupportMode) Then
+                        If Globals.IniSettings.SkipFileSecurityChecks OrElse IOHelpers.EnsureFileAccess(sCallFile, SupportMode) Then
                             If IOHelpers.FileExists(sCallFile, SupportMode) Then
                                 ' Renaming to ".dead" takes the file out of the "*.xml"
                                 ' search, so it is not retried on later runs.
@@ -50,13 +50,13 @@ Public Class WebSvcQueue
                         End If
                     End If
                 Next
-                arr = Directory.GetFiles(IniSettings.WebServiceCallQueuePath, "*.dead")
+                arr = Directory.GetFiles(Globals.IniSettings.WebServiceCallQueuePath, "*.dead")
                 For Each sCallFile As String In arr
                     ' Age is measured from the file's last write time, which the move keeps. A
                     ' call saved 8 days ago and set aside in this pass is deleted in the same
                     ' Flush.
                     If Math.Abs(DateDiff(DateInterval.Day, File.GetLastWriteTime(sCallFile), DataHelpers.DateNow)) > 7 Then
-                        If IniSettings.SkipFileSecurityChecks OrElse IOHelpers.EnsureFileAccess(sCallFile, SupportMode) Then
+                        If Globals.IniSettings.SkipFileSecurityChecks OrElse IOHelpers.EnsureFileAccess(sCallFile, SupportMode) Then
                             If IOHelpers.FileExists(sCallFile, SupportMode) Then
                                 File.Delete(sCallFile)
                             End If

@@ -264,7 +264,7 @@ Public Class ctlLicensing
             ' A fresh License replaces the previous one on each load; if no file exists it is left
             ' unloaded.
             _License = New License()
-            If IO.File.Exists(Globals.IniSettings.LicenseFilePath) Then
+            If System.IO.File.Exists(Globals.IniSettings.LicenseFilePath) Then
                 _License.Load(Globals.IniSettings.LicenseFilePath) 'Load the saved license file.
             End If
 

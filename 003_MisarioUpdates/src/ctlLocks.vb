@@ -72,7 +72,7 @@ Public Class ctlLocks
                 ' The watcher is created once, after the first fill, so folder events only trigger
                 ' reloads after an initial load.
                 If _Watcher Is Nothing Then
-                    _Watcher = New FileSystemWatcher(IniSettings.LocksPath, "*.lock")
+                    _Watcher = New FileSystemWatcher(Globals.IniSettings.LocksPath, "*.lock")
                     _Watcher.IncludeSubdirectories = False
                     _Watcher.NotifyFilter = NotifyFilters.CreationTime Or NotifyFilters.FileName Or NotifyFilters.LastWrite Or NotifyFilters.Size
                     _Watcher.EnableRaisingEvents = True

@@ -170,13 +170,13 @@ Public Class ctlSelfTest
             If CheckAbort() Then Exit Sub
             StartTest("Local file access...")
             Thread.Sleep(interval)
-            pass = IOHelpers.EnsureDirectoryAccess(IniSettings.LocalDataPath, SupportMode)
+            pass = IOHelpers.EnsureDirectoryAccess(Globals.IniSettings.LocalDataPath, SupportMode)
             If Not pass Then fail = True
             CompleteTest(pass)
             If CheckAbort() Then Exit Sub
             StartTest("Server file access...")
             Thread.Sleep(interval)
-            pass = IOHelpers.EnsureDirectoryAccess(IniSettings.ServerDataPath, SupportMode)
+            pass = IOHelpers.EnsureDirectoryAccess(Globals.IniSettings.ServerDataPath, SupportMode)
             If Not pass Then fail = True
             CompleteTest(pass)
             If CheckAbort() Then Exit Sub
@@ -204,7 +204,7 @@ Public Class ctlSelfTest
             Dim status As enumUpdateManagerStatus = _Manager.GetStatus(False)
             ' Only Unknown counts as a failure. Any other status passes, and its name is shown on
             ' the row.
-            pass = status <> enumUpdateManagerStatus.Unknown
+            pass = status <> enumUpdateManagerStatus.None
             If Not pass Then fail = True
             CompleteTest(pass, "[" & status.ToString & "]")
             If CheckAbort() Then Exit Sub
