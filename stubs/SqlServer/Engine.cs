@@ -99,10 +99,12 @@ namespace SqlServerStandIn
 				int n = r.FieldCount;
 				var names = new string[n];
 				var decl = new string[n];
+				var declared = new Type[n];
 				for (int i = 0; i < n; i++)
 				{
 					names[i] = r.GetName(i);
 					decl[i] = (r.GetDataTypeName(i) ?? "").ToLowerInvariant();
+					declared[i] = r.GetFieldType(i);
 				}
 				var rows = new List<object[]>();
 				while (r.Read())
@@ -115,7 +117,7 @@ namespace SqlServerStandIn
 				for (int i = 0; i < n; i++)
 				{
 					object first = rows.Select(x => x[i]).FirstOrDefault(x => x != null);
-					types[i] = WireTypeOf(first != null ? first.GetType() : typeof(string), decl[i]);
+					types[i] = WireTypeOf(first != null ? first.GetType() : declared[i], decl[i]);
 				}
 				w.ColMetadata(names, types);
 				foreach (object[] row in rows) w.Row(types, row);

@@ -81,8 +81,7 @@ namespace SqlServerStandIn
 					if (_nextPacketSize > 0) _packetSize = _nextPacketSize;
 				}
 			}
-			catch (IOException) { }
-			catch (SocketException) { }
+			catch (Exception) { }  // a dropped or malformed connection ends only this session
 			finally { _client.Close(); }
 		}
 
