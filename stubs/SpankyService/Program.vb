@@ -45,6 +45,10 @@ Public Module Program
         t.Start()
         Console.In.ReadToEnd()
         listener.Stop()
+        Try
+            Directory.Delete(appDir, True)
+        Catch ex As IOException
+        End Try
         Return 0
     End Function
 
