@@ -8,6 +8,7 @@ namespace Misario.Licensing.Constraints
 
 		private DateTime _EndDate = System.DateTime.MaxValue;
 
+		[ConstraintValue]
 		public DateTime StartDate
 		{
 			get
@@ -20,6 +21,7 @@ namespace Misario.Licensing.Constraints
 			}
 		}
 
+		[ConstraintValue]
 		public DateTime EndDate
 		{
 			get
