@@ -80,26 +80,20 @@ Namespace Global.Misario.BITS
     Public Class JobProgress
         Public ReadOnly BytesTotal As ULong
         Public ReadOnly BytesTransferred As ULong
-        Public ReadOnly FilesTotal As UInteger
-        Public ReadOnly FilesTransferred As UInteger
 
         Friend Sub New(ByVal p As _BG_JOB_PROGRESS)
             BytesTotal = p.BytesTotal
             BytesTransferred = p.BytesTransferred
-            FilesTotal = p.FilesTotal
-            FilesTransferred = p.FilesTransferred
         End Sub
     End Class
 
     Public Class FileProgress
         Public ReadOnly BytesTotal As ULong
         Public ReadOnly BytesTransferred As ULong
-        Public ReadOnly Completed As Boolean
 
         Friend Sub New(ByVal p As _BG_FILE_PROGRESS)
             BytesTotal = p.BytesTotal
             BytesTransferred = p.BytesTransferred
-            Completed = p.Completed <> 0
         End Sub
     End Class
 
