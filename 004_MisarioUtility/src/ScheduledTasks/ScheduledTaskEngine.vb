@@ -162,7 +162,7 @@ Public Class ScheduledTaskEngine
                         ' We don't have to do anything until 'dueTime',
                         ' so wait until then to pulse us.
                         Dim ts As TimeSpan = task.ScheduleDate - DataHelpers.DateNow()
-                        If ts.Milliseconds > 0 Then
+                        If ts.TotalMilliseconds > 0 Then
                             ' Add or Remove can pulse before ts has passed, and the loop then
                             ' re-evaluates the earliest task.
                             Monitor.Wait(_SyncObj, ts)
