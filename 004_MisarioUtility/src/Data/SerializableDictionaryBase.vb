@@ -101,7 +101,7 @@ Namespace Data
         End Function
         Public Sub ReadXml(ByVal reader As XmlReader) Implements IXmlSerializable.ReadXml
             ' 读取并丢弃 type=xxxx 属性
-            reader.ReadOuterXml()
+            reader.MoveToContent()
 
             Dim keySerializer As New XmlSerializer(GetType(K))
             Dim valueSerializer As New XmlSerializer(GetType(T))
