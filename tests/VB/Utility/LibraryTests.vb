@@ -42,7 +42,7 @@ Public Class LibraryTests
         Assert.Equal(2, loaded.Count)
         Assert.Equal(640, loaded("Width").ValueInt32)
         Assert.Equal("Main", loaded("Title").ValueStr)
-        Dim sFile As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), Windows.Forms.Application.CompanyName, Windows.Forms.Application.ProductName, sID.Replace("-", "") & ".xml")
+        Dim sFile As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), System.Windows.Forms.Application.CompanyName, System.Windows.Forms.Application.ProductName, sID.Replace("-", "") & ".xml")
         File.Delete(sFile)
     End Sub
 
