@@ -11,8 +11,9 @@ Namespace Win32
         Public Const [FALSE] As Integer = 0
 
         ' kernel32
-        Public Declare Ansi Function GetPrivateProfileStringAPI Lib "kernel32" Alias "GetPrivateProfileStringA" (ByVal lpAppName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
-        Public Declare Ansi Function WritePrivateProfileStringAPI Lib "kernel32" Alias "WritePrivateProfileStringA" (ByVal lpAppName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
+        ' Input strings are plain LPStr (Nothing passes NULL); only lpReturnedString comes back filled.
+        Public Declare Ansi Function GetPrivateProfileStringAPI Lib "kernel32" Alias "GetPrivateProfileStringA" (<MarshalAs(UnmanagedType.LPStr)> ByVal lpAppName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpKeyName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Integer, <MarshalAs(UnmanagedType.LPStr)> ByVal lpFileName As String) As Integer
+        Public Declare Ansi Function WritePrivateProfileStringAPI Lib "kernel32" Alias "WritePrivateProfileStringA" (<MarshalAs(UnmanagedType.LPStr)> ByVal lpAppName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpKeyName As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpString As String, <MarshalAs(UnmanagedType.LPStr)> ByVal lpFileName As String) As Integer
         Public Declare Function ProcessIdToSessionId Lib "kernel32" (ByVal dwProcessId As UInteger, ByRef pSessionId As UInteger) As Boolean
         Public Declare Ansi Function lstrcpy Lib "kernel32" Alias "lstrcpyA" (ByVal lpString1 As String, ByVal lpString2 As IntPtr) As IntPtr
 
