@@ -3,7 +3,7 @@
  * GetPrivateProfileStringA and WritePrivateProfileStringA. Built as libkernel32.so, which
  * Mono loads for `Declare ... Lib "kernel32"`. Sections and keys match without regard to
  * case, values are trimmed and lose surrounding quotes, lines starting with ';' are
- * comments. A file name without a folder is looked up in %WINDIR% when that is set, as
+ * comments. A file name without a folder is looked up in %windir% when that is set, as
  * Windows does; backslashes in paths are read as slashes. */
 #include <ctype.h>
 #include <stdio.h>
@@ -15,7 +15,7 @@
 
 static void resolve(const char *name, char *out, size_t n)
 {
-    const char *windir = getenv("WINDIR");
+    const char *windir = getenv("windir") ? getenv("windir") : getenv("WINDIR");
     char *p;
     if (!strchr(name, '/') && !strchr(name, '\\') && windir && *windir)
         snprintf(out, n, "%s/%s", windir, name);
