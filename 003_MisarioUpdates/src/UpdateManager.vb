@@ -303,8 +303,10 @@ Partial Public Class UpdateManager
     Public Sub ForceCacheRefresh()
         Try
             If DataCache Is Nothing Then Exit Sub
+            ' Down times first: the other tables are fetched only outside a down time.
+            RefreshCacheItem(enumCacheTable.ServerDownTime)
             For Each id As enumCacheTable In [Enum].GetValues(GetType(enumCacheTable))
-                RefreshCacheItem(id)
+                If id <> enumCacheTable.ServerDownTime Then RefreshCacheItem(id)
             Next
             RaiseEvent CacheRefreshed(Me, New UpdateManagerEventArgs)
         Catch ex As Exception

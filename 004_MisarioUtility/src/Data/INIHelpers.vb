@@ -264,7 +264,7 @@ ErrorHandler:
         If Len(sKey) > 0 Then
             ' if the local.ini exists, try it first
             If bLocalIniExists AndAlso Not bExplicitPath Then
-                lRet = Unmanaged.GetPrivateProfileStringAPI(sSection & vbNullChar, sKey, vbNullString, sValue, Len(sValue), LocalIniFilePath(sFileName) & vbNullChar)
+                lRet = Unmanaged.GetPrivateProfileStringAPI(sSection & vbNullChar, sKey, "", sValue, Len(sValue), LocalIniFilePath(sFileName) & vbNullChar)
             End If
 
             ' if lRet is 0, that means it failed or returned nothing
