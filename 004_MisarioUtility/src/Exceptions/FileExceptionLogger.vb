@@ -19,7 +19,7 @@ Namespace Exceptions
         Private _Format As enumFileFormat
         Private Shared _SyncObj As New Object
 
-        Public ReadOnly Property FilePath() As String
+        Private ReadOnly Property FilePath() As String
             Get
                 Return Regex.Replace(_FilePath, "\[\[(.+?)\]\]", Function(m As Match) Format(Now, m.Groups(1).Value))
             End Get
