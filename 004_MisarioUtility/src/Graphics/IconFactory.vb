@@ -134,11 +134,15 @@ ErrorHandler:
             Dim ctl As New Control
             Dim g As System.Drawing.Graphics = ctl.CreateGraphics
             Dim dc As IntPtr = g.GetHdc()
-            Dim cdp As ColorDepth = CType(Unmanaged.GetDeviceCaps(dc, 12), ColorDepth)
-            g.ReleaseHdc(dc)
-            g.Dispose()
-            ctl.Dispose()
-            Return cdp
+            Try
+                Return CType(Unmanaged.GetDeviceCaps(dc, 12), ColorDepth)
+            Finally
+                ' Released also when GetDeviceCaps fails: a Graphics still holding its context
+                ' cannot be finalized.
+                g.ReleaseHdc(dc)
+                g.Dispose()
+                ctl.Dispose()
+            End Try
         Catch
             ' Any failure here falls back to 32-bit.
             Return ColorDepth.Depth32Bit
