@@ -35,6 +35,14 @@ Namespace Controls.Colors
             Me.SelectedIndex = -1
         End Sub
 
+        ''' <summary>
+        ''' Rows grow with the font, e.g. when ResizeManager scales the list.
+        ''' </summary>
+        Protected Overrides Sub OnFontChanged(ByVal e As EventArgs)
+            MyBase.OnFontChanged(e)
+            Me.ItemHeight = System.Math.Max(16, Me.Font.Height + 2)
+        End Sub
+
         Protected Overrides Sub OnDrawItem(ByVal e As DrawItemEventArgs)
             e.DrawBackground()
             If e.Index >= 0 AndAlso e.Index < Me.Items.Count Then
