@@ -327,8 +327,20 @@ Friend Class CacheManager : Inherits CacheBase(Of enumCacheTable, CacheDataWrapp
         End If
 
         If item.IsExpired Then Throw New CacheItemExpiredException(item)
+        _LastRefreshedItem = item
         Return True
     End Function
+
+    ''' <summary>
+    ''' The item this thread refreshed last, for ItemRefreshed handlers: reading Item there would
+    ''' start another refresh of an item whose refresh attempt failed.
+    ''' </summary>
+    <ThreadStatic()> Private Shared _LastRefreshedItem As CacheItem
+    Friend ReadOnly Property LastRefreshedItem() As CacheItem
+        Get
+            Return _LastRefreshedItem
+        End Get
+    End Property
 
     Protected Overrides Function OnGetDataFromCache(ByVal ItemID As enumCacheTable, ByVal params As CacheDataFetchParams) As CacheDataWrapper
         Return Item(ItemID).Read()

@@ -323,7 +323,9 @@ Partial Public Class UpdateManager
     Private Sub DataCache_ItemRefreshed(ByVal sender As Object, ByVal e As CacheManager.CacheOperationEventArgs)
         Try
             Dim id As enumCacheTable = e.itemID
-            Dim data As CacheDataWrapper = DataCache(id).Read()
+            Dim item As CacheItem = DataCache.LastRefreshedItem
+            If item Is Nothing OrElse item.ID <> id Then Exit Sub
+            Dim data As CacheDataWrapper = item.Read()
             If data Is Nothing OrElse data.Object Is Nothing Then Exit Sub
             Dim sw As New StringWriter
             Dim ser As New XmlSerializer(data.Object.GetType)
