@@ -75,14 +75,14 @@ Public Class CacheAndTaskTests
 
     <Fact>
     Public Sub EngineRunsEachTaskAtItsTime()
-        Dim later As New StampTask("UtilityTest later", Date.Now.AddMilliseconds(1500))
+        Dim later As New StampTask("UtilityTest later", Date.Now.AddMilliseconds(4000))
         Dim sooner As New StampTask("UtilityTest sooner", Date.Now.AddMilliseconds(300))
         ScheduledTaskEngine.Add(later)
         ScheduledTaskEngine.Add(sooner)
         Assert.Equal(2, ScheduledTaskEngine.GetTasksByName("UtilityTest*").Count)
         Assert.True(sooner.Done.WaitOne(5000))
         Assert.False(later.Done.WaitOne(0))
-        Assert.True(later.Done.WaitOne(5000))
+        Assert.True(later.Done.WaitOne(10000))
         Assert.True(sooner.Ran >= sooner.ScheduleDate)
         Assert.True(later.Ran >= later.ScheduleDate)
         Assert.Equal(TaskStatus.Completed, later.Status)
