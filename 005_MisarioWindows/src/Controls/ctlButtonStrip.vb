@@ -135,13 +135,16 @@ Namespace Controls
         End Sub
 
         Protected Overrides Sub OnControlAdded(ByVal e As System.Windows.Forms.ControlEventArgs)
-            ' LayoutButtons casts every child to Button; this check enforces that rule.
+            ' Only buttons may stay on the strip; LayoutButtons skips anything else meanwhile.
             If TypeOf e.Control Is Button Then
                 ' Showing or hiding a button lays out the strip again, so hidden buttons leave no
                 ' gap.
                 AddHandler CType(e.Control, Button).VisibleChanged, AddressOf Button_VisibleChanged
                 MyBase.OnControlAdded(e)
             Else
+                ' The child is already in the collection here; it is taken out again so the strip
+                ' keeps only buttons.
+                Me.Controls.Remove(e.Control)
                 Throw New ArgumentException("This control can only contain Button controls.")
             End If
         End Sub
@@ -193,8 +196,8 @@ Namespace Controls
                         ' Total width of the visible buttons, e.g. three of width 75 with spacing
                         ' 5 give 235.
                         For index As Int32 = 0 To MyBase.Controls.Count - 1
-                            btn = CType(Me.Controls.Item(index), Button)
-                            If btn.Visible = True Then
+                            btn = TryCast(Me.Controls.Item(index), Button)
+                            If btn IsNot Nothing AndAlso btn.Visible = True Then
                                 iWidth += btn.Width
                                 If index > 0 Then iWidth += _ButtonSpacing
                             End If
@@ -207,8 +210,8 @@ Namespace Controls
                         For index As Int32 = 0 To MyBase.Controls.Count - 1
                             ' Center ignores left and right padding. For example, a panel 400 wide
                             ' with total width 235 starts at 200 - 117 = 83.
-                            btn = CType(Me.Controls.Item(index), Button)
-                            If btn.Visible = True Then
+                            btn = TryCast(Me.Controls.Item(index), Button)
+                            If btn IsNot Nothing AndAlso btn.Visible = True Then
                                 btn.Left = iLocation
                                 iLocation += (btn.Width + _ButtonSpacing)
                                 ' For example, a panel 40 high, a button 23 high and bottom
@@ -222,8 +225,8 @@ Namespace Controls
 
                         'Layout the buttons from left to right
                         For index As Int32 = 0 To MyBase.Controls.Count - 1
-                            btn = CType(Me.Controls.Item(index), Button)
-                            If btn.Visible = True Then
+                            btn = TryCast(Me.Controls.Item(index), Button)
+                            If btn IsNot Nothing AndAlso btn.Visible = True Then
                                 btn.Left = iLocation
                                 iLocation += (btn.Width + _ButtonSpacing)
                                 btn.Top = MyBase.Height - btn.Height - Me.Padding.Bottom
@@ -240,8 +243,8 @@ Namespace Controls
 
                         'Layout buttons from right to left
                         For index As Int32 = MyBase.Controls.Count - 1 To 0 Step -1
-                            btn = CType(Me.Controls.Item(index), Button)
-                            If btn.Visible = True Then
+                            btn = TryCast(Me.Controls.Item(index), Button)
+                            If btn IsNot Nothing AndAlso btn.Visible = True Then
                                 btn.Left = iLocation - btn.Width
                                 iLocation = btn.Left - _ButtonSpacing
                                 btn.Top = MyBase.Height - btn.Height - Me.Padding.Bottom
