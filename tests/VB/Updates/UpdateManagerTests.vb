@@ -44,9 +44,11 @@ Namespace Updates
         End Sub
 
         <Fact>
-        Public Sub ServiceDownKeepsNothingFreshAndSaysSo()
+        Public Sub ServiceDownServesCacheAndSaysSo()
             _F.Service.Stop()
             Try
+                Threading.Thread.Sleep(1500)
+                Assert.Equal("Lakeside Dental Practice", _M.GetCustomerInfo().Name)
                 Assert.False(_M.IsInternetAvailable(True))
                 Assert.False(_M.TestAnonymousWebSvcConnectivity())
                 Assert.Equal(enumUpdateManagerStatus.CustomerDataUnavailableNoInternet, _M.GetStatus(True))

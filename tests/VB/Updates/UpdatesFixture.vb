@@ -5,8 +5,8 @@ Namespace Updates
 
     ''' <summary>
     ''' One run of the update library: the service's stand-in on loopback, a Misario.INI beside
-    ''' Misario.Utility.dll naming a temporary SYS and working folder and the stand-in, and one
-    ''' UpdateManager over them (Globals are process-wide, so every test of the collection shares it).
+    ''' Misario.Utility.dll naming a temporary SYS and working folder and the stand-in (the cache asks
+    ''' the service again after a second), and one UpdateManager over them (Globals are process-wide, so every test of the collection shares it).
     ''' </summary>
     Public NotInheritable Class UpdatesFixture
         Implements IDisposable
@@ -21,7 +21,7 @@ Namespace Updates
         Public Sub New()
             Directory.CreateDirectory(Path.Combine(Root, "sys"))
             File.WriteAllText(IniPath, "[Environment]" & vbLf & "SYS=" & Path.Combine(Root, "sys") & vbLf & "working=" & Path.Combine(Root, "working") & vbLf &
-                              "[Updates]" & vbLf & "WebServiceUri=" & Service.Url & vbLf)
+                              "[Updates]" & vbLf & "WebServiceUri=" & Service.Url & vbLf & "CacheMinimumLifetimeMinutes=0.02" & vbLf)
             Manager = New UpdateManager()
         End Sub
 
