@@ -383,6 +383,11 @@ Partial Public Class UpdateManager
     ''' </summary>
     Public Sub LaunchEnrollmentWizard()
         Try
+            ' The wizard belongs on the UI thread, also when a second instance's /ENROLL asks.
+            If Application.OpenForms.Count > 0 AndAlso Application.OpenForms(0).InvokeRequired Then
+                Application.OpenForms(0).BeginInvoke(New MethodInvoker(AddressOf LaunchEnrollmentWizard))
+                Exit Sub
+            End If
             Dim frm As New frmRegister
             frm.Callback = AddressOf EnrollmentWizardClosed
             frm.Show()
