@@ -152,11 +152,11 @@ Partial Class frmMain
         Me.tpSettings.UseVisualStyleBackColor = True
         Me._InstallSettingsCtl.Location = New System.Drawing.Point(6, 6)
         Me._InstallSettingsCtl.Name = "_InstallSettingsCtl"
-        Me._InstallSettingsCtl.Size = New System.Drawing.Size(451, 356)
+        Me._InstallSettingsCtl.Size = New System.Drawing.Size(451, 392)
         Me._InstallSettingsCtl.TabIndex = 0
         Me.pnlScheduledTime.Controls.Add(Me.lblNextAutoInstallDate)
         Me.pnlScheduledTime.Controls.Add(Me.txtNextAutoInstallDate)
-        Me.pnlScheduledTime.Location = New System.Drawing.Point(6, 364)
+        Me.pnlScheduledTime.Location = New System.Drawing.Point(6, 400)
         Me.pnlScheduledTime.Name = "pnlScheduledTime"
         Me.pnlScheduledTime.Size = New System.Drawing.Size(451, 26)
         Me.pnlScheduledTime.Visible = False
@@ -171,14 +171,14 @@ Partial Class frmMain
         Me.txtNextAutoInstallDate.TabStop = False
         Me.Label1.AutoSize = True
         Me.Label1.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold)
-        Me.Label1.Location = New System.Drawing.Point(8, 396)
+        Me.Label1.Location = New System.Drawing.Point(8, 432)
         Me.Label1.Name = "Label1"
         Me.Label1.Text = "Administration"
-        Me.Label2.Location = New System.Drawing.Point(8, 414)
+        Me.Label2.Location = New System.Drawing.Point(8, 450)
         Me.Label2.Name = "Label2"
         Me.Label2.Size = New System.Drawing.Size(270, 30)
         Me.Label2.Text = "A password keeps others from changing these settings."
-        Me.btnSetAdministrationPassword.Location = New System.Drawing.Point(290, 414)
+        Me.btnSetAdministrationPassword.Location = New System.Drawing.Point(290, 450)
         Me.btnSetAdministrationPassword.Name = "btnSetAdministrationPassword"
         Me.btnSetAdministrationPassword.Size = New System.Drawing.Size(167, 23)
         Me.btnSetAdministrationPassword.TabIndex = 1
@@ -271,7 +271,7 @@ Partial Class frmMain
         Me.gbCustomerInfo.Controls.Add(Me._CustomerInfoCtl)
         Me.gbCustomerInfo.Location = New System.Drawing.Point(6, 6)
         Me.gbCustomerInfo.Name = "gbCustomerInfo"
-        Me.gbCustomerInfo.Size = New System.Drawing.Size(461, 330)
+        Me.gbCustomerInfo.Size = New System.Drawing.Size(470, 330)
         Me.gbCustomerInfo.Text = "Customer Information"
         Me._CustomerInfoCtl.Dock = System.Windows.Forms.DockStyle.Fill
         Me._CustomerInfoCtl.Name = "_CustomerInfoCtl"
@@ -442,7 +442,7 @@ Partial Class frmMain
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(484, 580)
+        Me.ClientSize = New System.Drawing.Size(484, 620)
         Me.ControlBox = False
         Me.Controls.Add(Me.tabMain)
         Me.Controls.Add(Me.pnlTop)
