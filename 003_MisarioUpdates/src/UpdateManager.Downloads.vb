@@ -154,16 +154,23 @@ Partial Public Class UpdateManager
             job.Complete()
             If Not IsDusUpdateJob(job) Then Exit Sub
             Dim sUpdateID As String = job.DisplayName.Substring(DUS_UPDATE_JOB_PREFIX.Length)
+            Dim bValid As Boolean = True
             For Each f As IBITSFile In job.Files()
-                Dim v As New DigitalSignatureValidator(f.LocalName)
-                If Not v.Validate() Then Continue For
+                If Not IsValidUpdateFile(f.LocalName) Then
+                    bValid = False
+                    Continue For
+                End If
                 Dim dhi As New DownloadHistoryItem
                 dhi.ProductUpdateID = sUpdateID
                 dhi.UpdateName = Path.GetFileName(f.LocalName)
                 dhi.FileSize = New FileInfo(f.LocalName).Length
                 dhi.Type = enumDownloadType.Update
+                While File.Exists(dhi.FileName)
+                    dhi.Date = dhi.Date.AddSeconds(1)
+                End While
                 dhi.Save()
             Next
+            If Not bValid Then Exit Sub
             WebSvcQueue.AddCall("AddProductUpdateDownload", New Object() {Globals.DPDat.CustomerID, sUpdateID})
             RaiseEvent UpdateDownloaded(Me, New UpdateManagerEventArgs)
         Catch ex As Exception
@@ -172,12 +179,27 @@ Partial Public Class UpdateManager
     End Sub
 
     ''' <summary>
-    ''' Installs every update that is ready, oldest release first.
+    ''' The file's Authenticode signature is valid and its signer the vendor's; a file that fails
+    ''' is deleted where the INI says so, so it is downloaded again.
+    ''' </summary>
+    Private Function IsValidUpdateFile(ByVal sFile As String) As Boolean
+        If New DigitalSignatureValidator(sFile).Validate() Then Return True
+        If Globals.IniSettings.DeleteUpdateFilesWithInvalidSignature AndAlso File.Exists(sFile) Then File.Delete(sFile)
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' Installs every update that is ready, oldest release first; an update whose prerequisite
+    ''' is installed on the way becomes ready and follows.
     ''' </summary>
     Public Sub InstallUpdates(ByVal eType As enumInstallType)
-        For Each item As UpdateHistoryItem In GetUpdatesReadyToInstall()
+        Dim tried As New List(Of String)
+        Do
+            Dim item As UpdateHistoryItem = GetUpdatesReadyToInstall().Find(Function(h) Not tried.Contains(h.ProductUpdateID))
+            If item Is Nothing Then Exit Do
+            tried.Add(item.ProductUpdateID)
             InstallUpdate(item, eType)
-        Next
+        Loop
     End Sub
 
     ''' <summary>
@@ -188,6 +210,7 @@ Partial Public Class UpdateManager
     Public Sub InstallUpdate(ByVal item As UpdateHistoryItem, ByVal eType As enumInstallType)
         Try
             If Globals.IniSettings.DisableInstalls OrElse item Is Nothing OrElse Not File.Exists(item.FileName) Then Exit Sub
+            If Not IsValidUpdateFile(item.FileName) Then Exit Sub
             RaiseEvent UpdateInstalling(Me, New UpdateManagerInstallEventArgs(item.Description))
             Dim hist As New InstallHistoryItem
             hist.ProductUpdateID = item.ProductUpdateID
@@ -206,6 +229,9 @@ Partial Public Class UpdateManager
                 End If
             End Using
             hist.Date = DateNow()
+            While File.Exists(hist.FileName)
+                hist.Date = hist.Date.AddSeconds(1)
+            End While
             hist.Save()
             WebSvcQueue.AddCall("AddProductUpdateInstallation", New Object() {Globals.DPDat.CustomerID, item.ProductUpdateID, My.Computer.Name.ToUpper, hist.Date})
             RaiseEvent UpdateInstalled(Me, New UpdateManagerInstallEventArgs(item.Description))

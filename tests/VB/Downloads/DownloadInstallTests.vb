@@ -1,0 +1,187 @@
+Imports System.Linq
+Imports System.Security.Cryptography.X509Certificates
+Imports Misario.Updates
+
+Namespace Downloads
+
+    ''' <summary>
+    ''' The signed installer stand-in (stubs/Installer) and its two test certificates, trusted as
+    ''' roots for the tests' run only.
+    ''' </summary>
+    Public NotInheritable Class SignedInstallers
+        Implements IDisposable
+
+        Public ReadOnly Dir As String
+        Private ReadOnly _Roots As New List(Of X509Certificate2)
+
+        Public Sub New()
+            Dim bin As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar))
+            Dim root As DirectoryInfo = bin
+            Do Until Directory.Exists(Path.Combine(root.FullName, "stubs", "Installer"))
+                root = root.Parent
+            Loop
+            Dir = Path.Combine(root.FullName, "stubs", "Installer", "bin", bin.Parent.Name, bin.Name)
+            Using store As New X509Store(StoreName.Root, StoreLocation.CurrentUser)
+                store.Open(OpenFlags.ReadWrite)
+                For Each sCer As String In Directory.GetFiles(Dir, "*.cer")
+                    _Roots.Add(New X509Certificate2(sCer))
+                    store.Add(_Roots(_Roots.Count - 1))
+                Next
+            End Using
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Using store As New X509Store(StoreName.Root, StoreLocation.CurrentUser)
+                store.Open(OpenFlags.ReadWrite)
+                For Each c As X509Certificate2 In _Roots
+                    store.Remove(c)
+                Next
+            End Using
+        End Sub
+
+    End Class
+
+    ''' <summary>UpdateManager's downloads (BITS stand-in) and installs (installer stand-in).</summary>
+    <Collection("Updates")>
+    Public Class DownloadInstallTests
+        Implements IClassFixture(Of SignedInstallers)
+
+        Private Const Charting As String = "a1d0c6e8-3f8e-4b5c-9a1e-000000000101"
+        Private Const Imaging As String = "a1d0c6e8-3f8e-4b5c-9a1e-000000000201"
+        Private Shared ReadOnly UpdateNames As String() = {"ChartingUpdate_5.2.1.exe", "ImagingUpdate_3.0.4.exe"}
+        Private ReadOnly _F As Updates.UpdatesFixture
+        Private ReadOnly _M As UpdateManager
+        Private ReadOnly _Signed As SignedInstallers
+        Private ReadOnly _Updates As String = Globals.IniSettings.UpdatesPath
+
+        Shared Sub New()
+            If Environment.GetEnvironmentVariable("BITS_STANDIN_DIR") Is Nothing Then
+                Environment.SetEnvironmentVariable("BITS_STANDIN_DIR", Path.Combine(Path.GetTempPath(), "bits-" & Guid.NewGuid().ToString("N")))
+            End If
+        End Sub
+
+        Public Sub New(fixture As Updates.UpdatesFixture, signed As SignedInstallers)
+            _F = fixture
+            _M = fixture.Manager
+            _Signed = signed
+            _F.Enroll()
+            _M.ForceCacheRefresh()
+            For Each sDir As String In {_Updates, Globals.IniSettings.DigitalSigValidatorPath, Globals.IniSettings.InstallHistoryPath, Globals.IniSettings.DownloadHistoryPath}
+                For Each sFile As String In Directory.GetFiles(sDir)
+                    File.Delete(sFile)
+                Next
+            Next
+            For Each sExe As String In {"Contoso/Charting/Charting.exe", "Contoso/Imaging/Imaging.exe"}
+                Directory.CreateDirectory(Path.GetDirectoryName(Path.Combine(Globals.IniSettings.LocalSystemPath, sExe)))
+                File.WriteAllText(Path.Combine(Globals.IniSettings.LocalSystemPath, sExe), "")
+            Next
+        End Sub
+
+        Private Function Received(ByVal sMethod As String) As String
+            Dim sFile As String = Path.Combine(_F.Service.DataDir, "received", sMethod & ".txt")
+            Return If(File.Exists(sFile), File.ReadAllText(sFile), "")
+        End Function
+
+        Private Function InstalledLog() As String()
+            Dim sFile As String = Path.Combine(_Updates, "installed.log")
+            Return If(File.Exists(sFile), File.ReadAllLines(sFile).Select(Function(l) l.Split(CChar(vbTab))(0)).ToArray(), New String() {})
+        End Function
+
+        Private Sub PutUpdateFiles()
+            For Each sName As String In UpdateNames
+                File.Copy(Path.Combine(_Signed.Dir, "Installer.signed.exe"), Path.Combine(_Updates, sName))
+            Next
+        End Sub
+
+        Private Function Item(ByVal sID As String) As UpdateHistoryItem
+            Return _M.GetUpdateHistory().Find(Function(h) h.ProductUpdateID = sID)
+        End Function
+
+        <Fact>
+        Public Sub NewUpdatesAreDownloadedCheckedAndOfferedUnlessAltered()
+            Dim sServed As String = Path.Combine(_F.Service.DataDir, "files", UpdateNames(1))
+            Dim original As Byte() = File.ReadAllBytes(sServed)
+            Dim altered As Byte() = CType(original.Clone(), Byte())
+            altered(600) = altered(600) Xor CByte(1)
+            File.WriteAllBytes(sServed, altered)
+            Dim iDownloaded As Integer = 0
+            AddHandler _M.UpdateDownloaded, Sub(s, e) iDownloaded += 1
+            Try
+                Assert.True(_M.DownloadUpdates(True))
+                Assert.Equal(2, _M.DownloadManager.GetListofJobs(Misario.BITS.JobType.Download).Cast(Of Misario.BITS.IJob).Count(Function(j) _M.IsDusUpdateJob(j)))
+                Dim deadline As Date = Date.Now.AddSeconds(30)
+                Do Until _M.CompleteJobs()
+                    Assert.True(Date.Now < deadline)
+                    Threading.Thread.Sleep(100)
+                Loop
+            Finally
+                File.WriteAllBytes(sServed, original)
+            End Try
+
+            Assert.Equal(1, iDownloaded)
+            Assert.True(File.Exists(Path.Combine(_Updates, UpdateNames(0))))
+            Assert.False(File.Exists(Path.Combine(_Updates, UpdateNames(1))))
+            Dim downloads As New DownloadHistory
+            downloads.Load(enumDownloadType.Update)
+            Assert.Equal(Charting, Assert.Single(downloads).ProductUpdateID)
+            Assert.Contains(Charting, Received("AddProductUpdateDownload"))
+            Assert.DoesNotContain(Imaging, Received("AddProductUpdateDownload"))
+            Assert.Equal(Charting, Assert.Single(_M.GetUpdatesReadyToInstall()).ProductUpdateID)
+        End Sub
+
+        <Fact>
+        Public Sub SignatureRules()
+            For Each sCase As String() In {New String() {"Installer.signed.exe", "True"}, New String() {"OtherSigner.exe", "False"}, New String() {"Installer.exe", "False"}}
+                Dim sFile As String = Path.Combine(_Updates, "case-" & sCase(0))
+                File.Copy(Path.Combine(_Signed.Dir, sCase(0)), sFile)
+                Assert.Equal(CBool(sCase(1)), New DigitalSignatureValidator(sFile).Validate())
+            Next
+            Dim sAltered As String = Path.Combine(_Updates, "altered.exe")
+            Dim bytes As Byte() = File.ReadAllBytes(Path.Combine(_Signed.Dir, "Installer.signed.exe"))
+            bytes(600) = bytes(600) Xor CByte(1)
+            File.WriteAllBytes(sAltered, bytes)
+            Dim v As New DigitalSignatureValidator(sAltered)
+            Assert.False(v.Validate())
+            Assert.Equal(Misario.Utility.Crypto.Authenticode.enumAuthenticodeFailureReason.HashMismatch, v.FailureReason)
+        End Sub
+
+        <Fact>
+        Public Sub InstallAllRunsInstallersInOrderAndReportsThem()
+            PutUpdateFiles()
+            Dim installed As New List(Of String)
+            AddHandler _M.UpdateInstalled, Sub(s, e) installed.Add(e.UpdateDescription)
+
+            _M.InstallUpdates(enumInstallType.Automatic)
+
+            Assert.Equal(UpdateNames, InstalledLog())
+            Assert.Equal({"Contoso Charting 5.2.1", "Contoso Imaging 3.0.4"}, installed)
+            Dim history As List(Of UpdateHistoryItem) = _M.GetUpdateHistory()
+            Assert.Equal(2, _M.GetUpdatesInstalled(history).FindAll(Function(h) h.Status = enumUpdateStatus.Installed).Count)
+            Assert.Empty(_M.GetUpdatesReadyToInstall(history))
+            Assert.Contains(Imaging, Received("AddProductUpdateInstallation"))
+        End Sub
+
+        <Fact>
+        Public Sub InstallerOutlivingTheTimeoutLeavesAnIncompleteInstallToReinstall()
+            PutUpdateFiles()
+            Dim sIni As String = File.ReadAllText(_F.IniPath)
+            Dim sHold As String = Path.Combine(_Updates, UpdateNames(0) & ".hold")
+            File.WriteAllText(sHold, "")
+            File.AppendAllText(_F.IniPath, "InstallTimeoutMinutes=1" & vbLf)
+            Globals.IniSettings.Load()
+            Try
+                _M.InstallUpdate(Item(Charting), enumInstallType.Manual)
+            Finally
+                File.Delete(sHold)
+                File.WriteAllText(_F.IniPath, sIni)
+                Globals.IniSettings.Load()
+            End Try
+            Assert.Equal(enumUpdateStatus.Installed_and_Incomplete, Item(Charting).Status)
+
+            _M.InstallUpdate(Item(Charting), enumInstallType.Manual_Support)
+            Assert.Equal(enumUpdateStatus.Installed, Item(Charting).Status)
+        End Sub
+
+    End Class
+
+End Namespace
