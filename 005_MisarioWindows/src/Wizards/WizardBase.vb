@@ -60,9 +60,10 @@ Namespace Wizards
             wizardTop.Controls.AddRange(New Control() {stepTitle, stepDescription, logo})
             topLine.Dock = DockStyle.Top
 
-            sidePanel.SetBounds(0, 0, 164, 269)
+            ' The side bar leaves exterior pages their designed width (472 of 549).
+            sidePanel.SetBounds(0, 0, 77, 269)
             sidePanel.Dock = DockStyle.Left
-            sideLogo.SetBounds(8, 8, 148, 148)
+            sideLogo.SetBounds(0, 8, 77, 64)
             sideLogo.SizeMode = PictureBoxSizeMode.CenterImage
             sideLogo.BackColor = Color.Transparent
             sidePanel.Controls.Add(sideLogo)
