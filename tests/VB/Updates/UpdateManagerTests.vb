@@ -36,6 +36,18 @@ Namespace Updates
         End Sub
 
         <Fact>
+        Public Sub BlacklistedCustomerIsShutOut()
+            Dim sFile As String = Path.Combine(_F.Service.DataDir, "accounts.xml")
+            Dim sOld As String = File.ReadAllText(sFile)
+            Try
+                File.WriteAllText(sFile, sOld.Replace("<Blacklisted>false</Blacklisted>", "<Blacklisted>true</Blacklisted>"))
+                Assert.True(_M.IsBlacklisted())
+            Finally
+                File.WriteAllText(sFile, sOld)
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub UnknownEnrollmentIsRefused()
             _F.SetEnrollment(UpdatesFixture.CustomerID, "not the password")
             Assert.True(_M.IsTokenValid)
