@@ -664,11 +664,12 @@ Partial Public Class UpdateManager
 
     ''' <summary>
     ''' Downloads the licence unless the one on disk is younger than LicenseRefreshIntervalMinutes
-    ''' (bForce: always); a failed call waits in the web-call queue.
+    ''' (bForce: always). A refused or failed download leaves the licence file as it was; the
+    ''' licence refresh task tries again.
     ''' </summary>
     Public Sub RefreshLicenseData(ByVal bForce As Boolean)
         Try
-            If IsEnrolled Then WebSvcQueue.AddCall("GetLicense", New Object() {bForce})
+            If IsEnrolled Then Call New WebSvcProxy().GetLicense(bForce)
         Catch ex As Exception
             ExceptionHandler.HandleException(ex)
         End Try
