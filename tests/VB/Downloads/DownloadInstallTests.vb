@@ -6,13 +6,11 @@ Namespace Downloads
 
     ''' <summary>
     ''' The signed installer stand-in (stubs/Installer) and its two test certificates, trusted as
-    ''' roots for the tests' run only.
+    ''' roots in the user's store as a site trusts its vendor's. They stay trusted: runs of the tests
+    ''' in the same tree at the same time share them.
     ''' </summary>
     Public NotInheritable Class SignedInstallers
-        Implements IDisposable
-
         Public ReadOnly Dir As String
-        Private ReadOnly _Roots As New List(Of X509Certificate2)
 
         Public Sub New()
             Dim bin As New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar))
@@ -24,21 +22,10 @@ Namespace Downloads
             Using store As New X509Store(StoreName.Root, StoreLocation.CurrentUser)
                 store.Open(OpenFlags.ReadWrite)
                 For Each sCer As String In Directory.GetFiles(Dir, "*.cer")
-                    _Roots.Add(New X509Certificate2(sCer))
-                    store.Add(_Roots(_Roots.Count - 1))
+                    store.Add(New X509Certificate2(sCer))
                 Next
             End Using
         End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Using store As New X509Store(StoreName.Root, StoreLocation.CurrentUser)
-                store.Open(OpenFlags.ReadWrite)
-                For Each c As X509Certificate2 In _Roots
-                    store.Remove(c)
-                Next
-            End Using
-        End Sub
-
     End Class
 
     ''' <summary>UpdateManager's downloads (BITS stand-in) and installs (installer stand-in).</summary>
