@@ -13,7 +13,7 @@ Namespace Global.Misario.Windows.SingleInstancing
     ''' <summary>
     ''' Tells the first running instance of the program from a later launch by the same user on this
     ''' machine. The first instance holds a listening socket on the loopback address, at a port taken
-    ''' from the program and user names; a later launch cannot bind that port, so it hands its command
+    ''' from the program's path and the user name; a later launch cannot bind that port, so it hands its command
     ''' line to the first instance there and reports that it is not the first. (Named mutexes would not
     ''' do: under Mono they are visible only inside one process.)
     ''' </summary>
@@ -28,11 +28,11 @@ Namespace Global.Misario.Windows.SingleInstancing
         End Sub
 
         ''' <summary>
-        ''' A port in the dynamic range (49152-65535) that depends only on the program and the user.
+        ''' A port in the dynamic range (49152-65535) that depends only on the program's path and the user.
         ''' </summary>
         Private Shared ReadOnly Property Port() As Integer
             Get
-                Dim key As String = Path.GetFileNameWithoutExtension(Reflection.Assembly.GetEntryAssembly().Location).ToUpperInvariant() & "|" & Environment.UserName
+                Dim key As String = Reflection.Assembly.GetEntryAssembly().Location.ToUpperInvariant() & "|" & Environment.UserName
                 Using md5 As MD5 = MD5.Create()
                     Dim hash As Byte() = md5.ComputeHash(Encoding.UTF8.GetBytes(key))
                     Return 49152 + (BitConverter.ToUInt16(hash, 0) Mod 16384)

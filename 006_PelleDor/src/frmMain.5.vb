@@ -282,7 +282,7 @@ Partial Public Class frmMain
             If _DatabaseSettings IsNot Nothing Then     'sometimes no database on install, just wait for service
                 If Not _Blacklisted Then
                     If _DatabaseSettings.InstallType = enumAutoManualInstall.Automatic Then
-                        If _DatabaseSettings.AutoPeriod = enumAutoPeriod.AtSystemStartup Then
+                        If _DatabaseSettings.AutoPeriod = enumAutoPeriod.AtLogon Then
                             'schedule a one-time installer task aprox n minutes after the Console is started.
                             Dim LoadDate As DateTime = DateNow().AddMinutes(2)
 
@@ -294,7 +294,7 @@ Partial Public Class frmMain
 
                             txtNextAutoInstallDate.Text = _CurrentInstallerTask.ScheduleDate.ToLongDateString & " at " & _CurrentInstallerTask.ScheduleDate.ToLongTimeString
                         Else
-                            txtNextAutoInstallDate.Text = _DatabaseSettings.AutoPeriod.ToString
+                            UpdateNextAutoInstallDateText()
                         End If
                     End If
                 End If
