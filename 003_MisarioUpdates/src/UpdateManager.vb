@@ -507,6 +507,7 @@ Partial Public Class UpdateManager
     ''' every update it depends on is installed.
     ''' </summary>
     Private Function GetReadyStatus(ByVal f As UpdateFile, ByVal installs As InstallHistory) As enumUpdateStatus
+        If Not IsValidUpdateFile(Path.Combine(Globals.IniSettings.UpdatesPath, f.FileName)) Then Return enumUpdateStatus.Not_Installed_Bad_Signature
         If Not f.ProductNotRequired AndAlso Not IsProductInstalled(f.ProductID) Then Return enumUpdateStatus.Not_Installed_and_Product_Missing
         If f.Dependencies IsNot Nothing Then
             For Each dep As SpankyWebSvc.CustomerUpdateFileDependency In f.Dependencies

@@ -5,13 +5,14 @@ Namespace Updates
     ''' <summary>UpdateManager's jobs against the update service's stand-in on loopback.</summary>
     <Collection("Updates")>
     Public Class UpdateManagerTests
+        Implements IClassFixture(Of Downloads.SignedInstallers)
 
         Private Const Charting As String = "a1d0c6e8-3f8e-4b5c-9a1e-000000000101"
         Private Const Imaging As String = "a1d0c6e8-3f8e-4b5c-9a1e-000000000201"
         Private ReadOnly _F As UpdatesFixture
         Private ReadOnly _M As UpdateManager
 
-        Public Sub New(fixture As UpdatesFixture)
+        Public Sub New(fixture As UpdatesFixture, signed As Downloads.SignedInstallers)
             _F = fixture
             _M = fixture.Manager
             _F.Enroll()
@@ -112,7 +113,7 @@ Namespace Updates
                 File.WriteAllText(Path.Combine(sys, sExe), "")
             Next
             For Each sName As String In {"ChartingUpdate_5.2.1.exe", "ImagingUpdate_3.0.4.exe"}
-                File.WriteAllText(Path.Combine(Globals.IniSettings.UpdatesPath, sName), "")
+                File.Copy(Path.Combine(_F.Service.DataDir, "files", sName), Path.Combine(Globals.IniSettings.UpdatesPath, sName), True)
             Next
             For Each f As String In Directory.GetFiles(Globals.IniSettings.InstallHistoryPath)
                 File.Delete(f)
