@@ -33,4 +33,14 @@ Public Class PasteFiringTextBox
         If Not bHandle Then MyBase.WndProc(m)
 
     End Sub
+
+    ' Mono's text box pastes Ctrl+V and Shift+Insert itself, with no WM_PASTE message.
+    Protected Overrides Function ProcessCmdKey(ByRef msg As System.Windows.Forms.Message, ByVal keyData As Keys) As Boolean
+        If keyData = (Keys.Control Or Keys.V) OrElse keyData = (Keys.Shift Or Keys.Insert) Then
+            Dim e As New HandledEventArgs
+            OnClipboardPaste(e)
+            If e.Handled Then Return True
+        End If
+        Return MyBase.ProcessCmdKey(msg, keyData)
+    End Function
 End Class
