@@ -100,7 +100,6 @@ Namespace Data
             Return el
         End Function
         Public Sub ReadXml(ByVal reader As XmlReader) Implements IXmlSerializable.ReadXml
-            ' 读取并丢弃 type=xxxx 属性
             reader.MoveToContent()
 
             Dim keySerializer As New XmlSerializer(GetType(K))
