@@ -244,6 +244,9 @@ Partial Public Class frmMain
             _DownloadTimer.AutoReset = True
             _DownloadTimer.Start()
             _TimerTaskBarNotifications.AutoReset = True
+            ' Balloons are shown from the UI thread: under Mono a balloon opened on the timer's
+            ' thread is never drawn or closed, and it covers the tray icon.
+            _TimerTaskBarNotifications.SynchronizingObject = Me
             _TimerTaskBarNotifications.Start()
 
             DebugEvent("SupportModeOnOff")
