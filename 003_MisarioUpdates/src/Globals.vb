@@ -142,6 +142,10 @@ Public Class Globals
                 ' The log window is created on the first event. The FormClosed handler clears
                 ' the field, so an event after the user closes it opens a new window.
                 If _DebugLog Is Nothing Then
+                    If frmDebugLog.UIContext IsNot Nothing AndAlso Threading.Thread.CurrentThread IsNot frmDebugLog.UIThread Then
+                        frmDebugLog.UIContext.Post(Sub(state) DebugEvent(CStr(state)), sEventMsg)
+                        Return False
+                    End If
                     _DebugLog = New frmDebugLog
                     _DebugLog.Show()
                 End If

@@ -60,6 +60,8 @@ Public Class ctlSelfTest
     ''' </summary>
     Private Function CheckAbort() As Boolean
         Try
+            ' A test stopped by closing the window has no list left to show the abort row in.
+            If _TestWorker.CancellationPending AndAlso (Me.IsDisposed OrElse Not Me.IsHandleCreated) Then Return True
             If Me.InvokeRequired Then
                 Dim d As New CheckAbortDelegate(AddressOf CheckAbort)
                 Return Me.Invoke(d)
@@ -104,6 +106,7 @@ Public Class ctlSelfTest
     ''' </summary>
     Private Sub CompleteTest(ByVal pass As Boolean, Optional ByVal msg As String = "")
         Try
+            If Me.IsDisposed OrElse Not Me.IsHandleCreated Then Return
             If Me.InvokeRequired Then
                 Dim d As New CompleteTestDelegate(AddressOf CompleteTest)
                 Me.BeginInvoke(d, New Object() {pass, msg})

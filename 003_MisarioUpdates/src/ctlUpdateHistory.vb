@@ -283,8 +283,9 @@ Public Class ctlUpdateHistory
             Return
         End If
         Dim hist As UpdateHistoryItem = CType(lvUpdates.SelectedItems(0).Tag, UpdateHistoryItem)
-        ' Runs on the UI thread, not on a worker.
+        ' Runs on the UI thread, not on a worker. The list then shows the item's new state.
         _Manager.DeleteHistoryItem(hist)
+        LoadControlAsync()
 
     End Sub
 

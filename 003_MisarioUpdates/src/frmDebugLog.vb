@@ -52,10 +52,22 @@ Public Class frmDebugLog
 
 #End Region
 
+    ''' <summary>
+    ''' The UI thread's context, taken when the first log window is made (on the UI thread, by the
+    ''' start-up's first debug event). A window made later from another thread would have no
+    ''' message loop, so Globals.DebugEvent opens it through this context.
+    ''' </summary>
+    Friend Shared UIContext As Threading.SynchronizationContext
+    Friend Shared UIThread As Threading.Thread
+
     Public Sub New()
         InitializeComponent()
 
         SetupForm()
+        If UIContext Is Nothing Then
+            UIContext = If(Threading.SynchronizationContext.Current, New WindowsFormsSynchronizationContext())
+            UIThread = Threading.Thread.CurrentThread
+        End If
     End Sub
 
 End Class
