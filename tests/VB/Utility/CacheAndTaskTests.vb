@@ -85,7 +85,7 @@ Public Class CacheAndTaskTests
         Assert.True(later.Done.WaitOne(10000))
         Assert.True(sooner.Ran >= sooner.ScheduleDate)
         Assert.True(later.Ran >= later.ScheduleDate)
-        Assert.Equal(TaskStatus.Completed, later.Status)
+        Assert.True(SpinWait.SpinUntil(Function() later.Status = TaskStatus.Completed, 5000))
         Assert.Empty(ScheduledTaskEngine.GetTasksByName("UtilityTest*"))
     End Sub
 End Class
