@@ -133,6 +133,7 @@ Namespace Forms
 				i = 0
 				Dim oHeader As ColumnHeader
 				For Each oHeader In TargetListView.Columns
+					Dim iDesigned As Integer = oHeader.Width
 					oHeader.AutoResize(ColumnHeaderAutoResizeStyle.ColumnContent)
 					' Each column ends up as wide as the wider of its content and its header:
 					' content 80 and header 120 gives 120.
@@ -141,10 +142,26 @@ Namespace Forms
 					If i > oHeader.Width Then
 						oHeader.Width = i
 					End If
+					' Mono measures nothing in a list that is not shown (a hidden tab) and leaves the
+					' -1/-2 markers, which it later draws a few pixels wide: the designed width stays
+					' until the list is shown and measured.
+					If oHeader.Width < 0 Then
+						oHeader.Width = iDesigned
+						RemoveHandler TargetListView.VisibleChanged, AddressOf AutosizeListViewColumnsWhenShown
+						AddHandler TargetListView.VisibleChanged, AddressOf AutosizeListViewColumnsWhenShown
+					End If
 				Next oHeader
 			Catch ex As Exception
 
 			End Try
+		End Sub
+
+		Private Shared Sub AutosizeListViewColumnsWhenShown(ByVal sender As Object, ByVal e As EventArgs)
+			Dim lv As ListView = DirectCast(sender, ListView)
+			If lv.Visible Then
+				RemoveHandler lv.VisibleChanged, AddressOf AutosizeListViewColumnsWhenShown
+				AutosizeListViewColumns(lv)
+			End If
 		End Sub
 
 		Public Shared Function SelectFromItemData(ByRef objList As ComboBox, ByVal objItemData As Object) As Boolean
