@@ -621,9 +621,9 @@ Partial Public Class frmMain
             'now we have the current date
             Dim tracker As New DateTime(nextDate.Year, nextDate.Month, nextDate.Day, time.Hour, time.Minute, 0)
             ' A day earlier than today, or today with the time already passed, moves to next
-            ' month. tracker still holds today's day, which AddMonths clamps. For example, Jan 31
-            ' gives Feb 28.
-            If day < nextDate.Day OrElse (day = nextDate.Day AndAlso nextDate.TimeOfDay > tracker.TimeOfDay) Then
+            ' month; a day past this month's end counts as its last day. tracker still holds
+            ' today's day, which AddMonths clamps. For example, Jan 31 gives Feb 28.
+            If day < nextDate.Day OrElse (System.Math.Min(day, Date.DaysInMonth(nextDate.Year, nextDate.Month)) = nextDate.Day AndAlso nextDate.TimeOfDay > tracker.TimeOfDay) Then
                 tracker = tracker.AddMonths(1)
             End If
             ' Clamps the requested day to the target month's length. For example, day 31 in April
