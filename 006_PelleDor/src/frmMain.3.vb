@@ -193,13 +193,13 @@ Partial Public Class frmMain
             If Not _CurrentInstallerReminderTask Is Nothing Then
                 ' Only a task still in the Scheduled state is cancelled, but the reference is
                 ' dropped in every case so the schedule calls after this build new tasks.
-                If _CurrentInstallerReminderTask.Status = TaskStatus.Waiting Then _
+                If _CurrentInstallerReminderTask.Status = TaskStatus.Scheduled Then _
                     _CurrentInstallerReminderTask.Cancel()
                 _CurrentInstallerReminderTask = Nothing
             End If
 
             If Not _CurrentInstallerTask Is Nothing Then
-                If _CurrentInstallerTask.Status = TaskStatus.Waiting Then _
+                If _CurrentInstallerTask.Status = TaskStatus.Scheduled Then _
                     _CurrentInstallerTask.Cancel()
                 _CurrentInstallerTask = Nothing
             End If
