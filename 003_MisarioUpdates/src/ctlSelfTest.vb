@@ -205,7 +205,7 @@ Public Class ctlSelfTest
             StartTest("Checking Status...")
             Thread.Sleep(interval)
             Dim status As enumUpdateManagerStatus = _Manager.GetStatus(False)
-            ' Only Unknown counts as a failure. Any other status passes, and its name is shown on
+            ' Only None counts as a failure. Any other status passes, and its name is shown on
             ' the row.
             pass = status <> enumUpdateManagerStatus.None
             If Not pass Then fail = True

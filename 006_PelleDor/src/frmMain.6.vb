@@ -97,7 +97,7 @@ Partial Public Class frmMain
     Private Sub ctxInstalled_Opening(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles ctxInstalled.Opening
         Try
             ' Reinstall is hidden by default and shown only for an item whose status is
-            ' ManuallyInstalled.
+            ' Installed_but_Not_By_DUS.
             miReinstallNow.Visible = False
             If lvUpdateHistory.SelectedItems.Count > 0 Then
                 ' Each row's Tag must hold an UpdateHistoryItem; any other Tag makes DirectCast
