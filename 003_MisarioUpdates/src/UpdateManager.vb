@@ -649,7 +649,7 @@ Partial Public Class UpdateManager
             WebSvcQueue.AddCall("SetCustomerProductFiles", New Object() {productFiles.ToArray})
 
             If Globals.IniSettings.UseDB AndAlso Len(Globals.IniSettings.DolDBServer) > 0 Then
-                Dim db As Utility.Data.Database = Utility.Data.DatabaseFactory.GetDatabase(Utility.Data.Providers.enumDataProviderType.SQLServer, Globals.IniSettings.DolDBServer, "", Globals.DPDat.User, Globals.DPDat.Password)
+                Dim db As Utility.Data.Database = Utility.Data.DatabaseFactory.GetDatabase(Utility.Data.Providers.enumDataProviderType.SQLServer, GetMisarioPlatformConnectString("", "", "", ""))
                 Dim sVersion As String = CStr(db.ExecuteScalar("SELECT @@VERSION"))
                 Dim iSizeMB As Integer = CInt(db.ExecuteScalar("SELECT SUM(size) / 128 FROM sys.database_files"))
                 WebSvcQueue.AddCall("SetCustomerSQLServerVersion", New Object() {sVersion, iSizeMB})
