@@ -203,6 +203,14 @@ Partial Public Class UpdateManager
     End Sub
 
     ''' <summary>
+    ''' An update is the program's own when one of its product's files is the running program.
+    ''' </summary>
+    Private Function IsOwnUpdate(ByVal item As UpdateHistoryItem) As Boolean
+        Dim sExe As String = Path.GetFileName(Application.ExecutablePath)
+        Return GetProductFiles(item.ProductID).Exists(Function(p) String.Equals(Path.GetFileName(p.InstalledPath.Replace("\"c, Path.DirectorySeparatorChar)), sExe, StringComparison.OrdinalIgnoreCase))
+    End Function
+
+    ''' <summary>
     ''' Runs the update's installer and waits up to InstallTimeoutMinutes; the install is recorded
     ''' (installed when the installer ended with exit code 0, else pending verification) and
     ''' reported to the service.
@@ -212,6 +220,8 @@ Partial Public Class UpdateManager
             If Globals.IniSettings.DisableInstalls OrElse item Is Nothing OrElse Not File.Exists(item.FileName) Then Exit Sub
             If Not IsValidUpdateFile(item.FileName) Then Exit Sub
             RaiseEvent UpdateInstalling(Me, New UpdateManagerInstallEventArgs(item.Description))
+            Dim bOwn As Boolean = IsOwnUpdate(item)
+            If bOwn Then RaiseEvent DusUpdateStarting(Me, New UpdateManagerEventArgs)
             Dim hist As New InstallHistoryItem
             hist.ProductUpdateID = item.ProductUpdateID
             hist.ProductID = item.ProductID
@@ -233,6 +243,7 @@ Partial Public Class UpdateManager
                 hist.Date = hist.Date.AddSeconds(1)
             End While
             hist.Save()
+            If bOwn AndAlso hist.InstallStatus <> enumInstallHistoryStatus.Installed Then RaiseEvent DusUpdateCancelled(Me, New UpdateManagerEventArgs)
             WebSvcQueue.AddCall("AddProductUpdateInstallation", New Object() {Globals.DPDat.CustomerID, item.ProductUpdateID, My.Computer.Name.ToUpper, hist.Date})
             RaiseEvent UpdateInstalled(Me, New UpdateManagerInstallEventArgs(item.Description))
         Catch ex As Exception

@@ -151,6 +151,15 @@ Namespace Downloads
         <Fact>
         Public Sub InstallerOutlivingTheTimeoutLeavesAnIncompleteInstallToReinstall()
             PutUpdateFiles()
+            ' Charting's product also holds the running program, so its update is the program's own.
+            Dim sProductFiles As String = Path.Combine(_F.Service.DataDir, "productfiles.xml")
+            Dim sOldFiles As String = File.ReadAllText(sProductFiles)
+            File.WriteAllText(sProductFiles, sOldFiles.Replace("</ArrayOfProductFile>", "<ProductFile><ProductID>6b29fc40-ca47-4d1a-8b5e-9f4a1d7c2e01</ProductID><Path>" &
+                              Path.GetFileName(System.Windows.Forms.Application.ExecutablePath) & "</Path></ProductFile></ArrayOfProductFile>"))
+            _M.ForceCacheRefresh()
+            Dim events As New List(Of String)
+            AddHandler _M.DusUpdateStarting, Sub(s, e) events.Add("starting")
+            AddHandler _M.DusUpdateCancelled, Sub(s, e) events.Add("cancelled")
             Dim sIni As String = File.ReadAllText(_F.IniPath)
             Dim sHold As String = Path.Combine(_Updates, UpdateNames(0) & ".hold")
             File.WriteAllText(sHold, "")
@@ -162,8 +171,10 @@ Namespace Downloads
                 File.Delete(sHold)
                 File.WriteAllText(_F.IniPath, sIni)
                 Globals.IniSettings.Load()
+                File.WriteAllText(sProductFiles, sOldFiles)
             End Try
             Assert.Equal(enumUpdateStatus.Installed_and_Incomplete, Item(Charting).Status)
+            Assert.Equal({"starting", "cancelled"}, events)
 
             _M.InstallUpdate(Item(Charting), enumInstallType.Manual_Support)
             Assert.Equal(enumUpdateStatus.Installed, Item(Charting).Status)
