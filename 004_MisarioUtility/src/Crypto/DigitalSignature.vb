@@ -52,6 +52,7 @@ Public Class DigitalSignature
         Dim s As MemoryStream = New MemoryStream
         Dim w As StreamWriter = New StreamWriter(s)
         w.Write(xml)
+        w.Flush()
         s.Seek(0, SeekOrigin.Begin)
         doc.Load(s)
         w.Close()

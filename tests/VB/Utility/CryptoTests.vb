@@ -61,6 +61,13 @@ Public Class CryptoTests
             Dim unsigned As New XmlDocument
             unsigned.LoadXml("<Cache/>")
             Assert.False(ds.Verify(pub, unsigned))
+
+            ' The same, signing the XML as a string.
+            Dim signed As New XmlDocument
+            signed.LoadXml(ds.Sign(priv, "<Cache><Item>data</Item></Cache>"))
+            Assert.True(ds.Verify(pub, signed))
+            signed.LoadXml(signed.OuterXml.Replace(">data<", ">date<"))
+            Assert.False(ds.Verify(pub, signed))
         Finally
             File.Delete(sFile)
         End Try
