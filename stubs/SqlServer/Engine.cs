@@ -1,7 +1,8 @@
 // Part of the SQL Server stand-in (see Program.cs): one database as a SQLite file, and the mapping of the
 // few T-SQL forms that the program sends ([bracket] names, dbo., N'' strings, CLUSTERED/ROWGUIDCOL,
 // WITH (index options), ON [PRIMARY], newid(), IF [NOT] EXISTS (... sys.objects ... OBJECT_ID(N'..')),
-// statements of one batch without ";", and date/uniqueidentifier literals given to INSERT).
+// statements of one batch without ";", date/uniqueidentifier literals given to INSERT, @@VERSION and
+// sys.database_files, whose one file is the SQLite file), and binds sp_executesql's @parameters.
 
 using System;
 using System.Collections.Generic;
@@ -17,9 +18,12 @@ namespace SqlServerStandIn
 	{
 		static readonly Dictionary<string, Engine> Open_ = new Dictionary<string, Engine>(StringComparer.OrdinalIgnoreCase);
 		readonly SqliteConnection _cn;
+		readonly string _path;
+		Dictionary<string, object> _args;
 
 		Engine(string path)
 		{
+			_path = path;
 			_cn = new SqliteConnection("Data Source=" + path);
 			_cn.Open();
 			Exec("PRAGMA synchronous=OFF; PRAGMA busy_timeout=30000");
@@ -39,18 +43,40 @@ namespace SqlServerStandIn
 			}
 		}
 
-		int Exec(string sql)
+		/// <summary>A command with the sp_executesql arguments that its text names, stored as INSERT stores literals.</summary>
+		SqliteCommand Command(string sql)
 		{
-			using (var cmd = new SqliteCommand(sql, _cn)) return cmd.ExecuteNonQuery();
+			var cmd = new SqliteCommand(sql, _cn);
+			if (_args != null)
+				foreach (Tok x in Tokenize(sql))
+				{
+					object v;
+					if (x.K != K.Word || !_args.TryGetValue(x.V, out v) || cmd.Parameters.Contains(x.V)) continue;
+					if (v is Guid) v = ((Guid)v).ToString("D").ToUpperInvariant();
+					else if (v is DateTime) v = ((DateTime)v).ToString("yyyy-MM-dd HH:mm:ss.fff", CultureInfo.InvariantCulture);
+					cmd.Parameters.Add(new SqliteParameter(x.V, v ?? DBNull.Value));
+				}
+			return cmd;
 		}
 
-		/// <summary>Runs one batch and returns its reply tokens. The first error ends the batch.</summary>
-		public TdsWriter Run(string sql)
+		int Exec(string sql)
+		{
+			using (var cmd = Command(sql)) return cmd.ExecuteNonQuery();
+		}
+
+		/// <summary>
+		/// Runs one batch, or with args the statement of sp_executesql, and returns its reply tokens. The first
+		/// error ends the batch.
+		/// </summary>
+		public TdsWriter Run(string sql, Dictionary<string, object> args = null)
 		{
 			var w = new TdsWriter();
+			int status = 0;
+			if (args != null) w.DoneToken = 0xFF;
 			lock (this)
 			{
 				bool skip = false;
+				_args = args;
 				try
 				{
 					foreach (List<Tok> stmt in Split(Tokenize(sql)))
@@ -68,11 +94,12 @@ namespace SqlServerStandIn
 						w.Error(208, "Invalid object name '" + msg.Substring(15) + "'.");
 					else
 						w.Error(50000, msg);
-					w.Done(0x02, 0, 0);
-					return w;
+					status = 0x02;
 				}
+				finally { _args = null; }
 			}
-			w.Done(0, 0, 0);
+			if (args == null) w.Done(status, 0, 0);
+			else w.DoneProc(status);
 			return w;
 		}
 
@@ -93,7 +120,7 @@ namespace SqlServerStandIn
 
 		void Select(string sql, TdsWriter w)
 		{
-			using (var cmd = new SqliteCommand(sql, _cn))
+			using (var cmd = Command(sql))
 			using (var r = cmd.ExecuteReader())
 			{
 				int n = r.FieldCount;
@@ -146,7 +173,7 @@ namespace SqlServerStandIn
 			if (not) p++;
 			if (!Is(t, p, "EXISTS") || !Is(t, p + 1, "(") || Close(t, p + 1) != t.Count - 1)
 				throw new NotSupportedException("Only IF [NOT] EXISTS (...) is supported by the SQL Server stand-in.");
-			using (var cmd = new SqliteCommand("SELECT EXISTS " + Emit(t.GetRange(p + 1, t.Count - p - 1)), _cn))
+			using (var cmd = Command("SELECT EXISTS " + Emit(t.GetRange(p + 1, t.Count - p - 1))))
 				return (Convert.ToInt64(cmd.ExecuteScalar()) != 0) != not;
 		}
 
@@ -217,6 +244,7 @@ namespace SqlServerStandIn
 			+ "||'-'||upper(hex(randomblob(2)))||'-'||upper(hex(randomblob(6))))";
 		const string SysObjects = "(SELECT lower(name) AS object_id, name, "
 			+ "CASE type WHEN 'table' THEN 'U' WHEN 'view' THEN 'V' ELSE '' END AS type FROM sqlite_master)";
+		const string Version = "('Microsoft SQL Server 11.0.2100 stand-in (SqlServerStandIn over SQLite ' || sqlite_version() || ')')";
 		static readonly string[] Starts = { "CREATE", "DROP", "ALTER", "INSERT", "UPDATE", "DELETE", "SELECT", "IF" };
 
 		static bool Is(List<Tok> t, int i, string v)
@@ -309,7 +337,7 @@ namespace SqlServerStandIn
 		}
 
 		/// <summary>Maps the T-SQL forms listed at the top of this file to SQLite's.</summary>
-		static List<Tok> Rewrite(List<Tok> t)
+		List<Tok> Rewrite(List<Tok> t)
 		{
 			var o = new List<Tok>();
 			for (int i = 0; i < t.Count; i++)
@@ -329,6 +357,13 @@ namespace SqlServerStandIn
 					i += 3;
 				}
 				else if (v == "SYS" && Is(t, i + 1, ".") && Is(t, i + 2, "objects")) { o.Add(new Tok(K.Raw, SysObjects)); i += 2; }
+				else if (v == "SYS" && Is(t, i + 1, ".") && Is(t, i + 2, "database_files"))
+				{
+					// size in 8 KB pages, as SQL Server counts it
+					o.Add(new Tok(K.Raw, "(SELECT " + (new FileInfo(_path).Length + 8191) / 8192 + " AS size)"));
+					i += 2;
+				}
+				else if (v == "@@VERSION") o.Add(new Tok(K.Raw, Version));
 				else o.Add(x);
 			}
 			return o;

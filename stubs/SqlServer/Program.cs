@@ -1,12 +1,13 @@
 // Stand-in for Microsoft SQL Server, which can't be had here. A small TDS 7.4 listener on 127.0.0.1 that
 // accepts the connection System.Data.SqlClient opens (pre-login answered "encryption not supported", so no
-// TLS; LOGIN7 with any SQL login) and runs SQL batches on one SQLite file per database,
+// TLS; LOGIN7 with any SQL login) and runs SQL batches and sp_executesql on one SQLite file per database,
 // <datadir>/<database>.db, through Mono.Data.Sqlite (Engine.cs maps the few T-SQL forms used).
 //   start:  mono SqlServerStandIn.exe <port> <datadir>     (port 0 picks a free port)
 //   prints: listening on 127.0.0.1,<port>
 //   connection string: server=127.0.0.1,<port>;database=<name>;user id=<any>;password=<any>
 
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Net;
 using System.Net.Sockets;
@@ -71,6 +72,7 @@ namespace SqlServerStandIn
 						case 0x12: w = PreLoginReply(); break;
 						case 0x10: w = Login(msg); break;
 						case 0x01: w = Batch(msg); break;
+						case 0x03: w = Rpc(msg); break;
 						case 0x06: w.Done(0x20, 0, 0); break;  // attention: acknowledge
 						default:
 							w.Error(50000, "TDS message type " + type + " is not supported by the SQL Server stand-in.");
@@ -194,20 +196,54 @@ namespace SqlServerStandIn
 			return w;
 		}
 
-		/// <summary>SQL batch: ALL_HEADERS (TDS 7.2+) then the UCS-2 text.</summary>
-		TdsWriter Batch(byte[] msg)
+		/// <summary>ALL_HEADERS (TDS 7.2+) come first in a batch or RPC request: where they end.</summary>
+		static int AfterHeaders(byte[] msg)
 		{
 			int start = BitConverter.ToInt32(msg, 0);
-			if (start < 4 || start > msg.Length) start = 0;
+			return start < 4 || start > msg.Length ? 0 : start;
+		}
+
+		static TdsWriter Refused(int number, string message)
+		{
+			var w = new TdsWriter();
+			w.Error(number, message);
+			w.Done(0x02, 0, 0);
+			return w;
+		}
+
+		/// <summary>SQL batch: ALL_HEADERS then the UCS-2 text.</summary>
+		TdsWriter Batch(byte[] msg)
+		{
+			int start = AfterHeaders(msg);
 			string sql = Encoding.Unicode.GetString(msg, start, msg.Length - start);
-			if (_db == null)
-			{
-				var w = new TdsWriter();
-				w.Error(18456, "Login failed: no login was received on this connection.");
-				w.Done(0x02, 0, 0);
-				return w;
-			}
+			if (_db == null) return Refused(18456, "Login failed: no login was received on this connection.");
 			return _db.Run(sql);
+		}
+
+		/// <summary>
+		/// RPC request, as SqlClient sends a command with parameters: sp_executesql (ProcID 10, or by name) with
+		/// the statement, the parameters' declarations, then the parameters, which the statement names.
+		/// </summary>
+		TdsWriter Rpc(byte[] msg)
+		{
+			var r = new TdsReader(msg, AfterHeaders(msg));
+			int n = r.UShort();
+			string proc = n == 0xFFFF ? (r.UShort() == 10 ? "sp_executesql" : "") : r.Chars(n);
+			r.UShort();  // option flags
+			if (!proc.EndsWith("sp_executesql", StringComparison.OrdinalIgnoreCase))
+				return Refused(2812, "Could not find stored procedure '" + proc + "'.");
+			if (_db == null) return Refused(18456, "Login failed: no login was received on this connection.");
+			string sql = null;
+			var args = new Dictionary<string, object>();
+			for (int i = 0; r.More; i++)
+			{
+				string name = r.Chars(r.Byte());
+				r.Byte();  // status flags
+				object value = r.Value();
+				if (i == 0) sql = (string)value;
+				else if (i > 1) args[name] = value;
+			}
+			return _db.Run(sql, args);
 		}
 	}
 }

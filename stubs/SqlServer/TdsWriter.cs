@@ -50,10 +50,20 @@ namespace SqlServerStandIn
 			});
 		}
 
+		/// <summary>DONE (0xFD), or DONEINPROC (0xFF) for the statements that sp_executesql runs.</summary>
+		public byte DoneToken = 0xFD;
+
 		/// <summary>status: 0x01 more, 0x02 error, 0x10 count valid, 0x20 attention acknowledged.</summary>
 		public void Done(int status, int curCmd, long rows)
 		{
-			Byte(0xFD); UShort(status); UShort(curCmd); Long(rows);
+			Byte(DoneToken); UShort(status); UShort(curCmd); Long(rows);
+		}
+
+		/// <summary>Ends a stored procedure's reply: RETURNSTATUS, then DONEPROC.</summary>
+		public void DoneProc(int status)
+		{
+			Byte(0x79); Int(status == 0 ? 0 : 1);
+			Byte(0xFE); UShort(status); UShort(0); Long(0);
 		}
 
 		public void ColMetadata(string[] names, WireType[] types)

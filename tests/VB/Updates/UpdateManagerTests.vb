@@ -141,9 +141,21 @@ Namespace Updates
 
         <Fact>
         Public Sub ComputerDataReachesServiceAndLicenceIsRefused()
-            _M.RefreshComputerData()
+            ' The site's database (INI UseDB and DolDBServer) is reported with its SQL Server.
+            Dim sIni As String = File.ReadAllText(_F.IniPath)
+            Using sql As New Utility.SqlStandIn
+                File.WriteAllText(_F.IniPath, sIni.Replace("[Environment]" & vbLf, "[Environment]" & vbLf & "UseDB=1" & vbLf & "DolDBServer=" & sql.Server & vbLf))
+                Globals.IniSettings.Load()
+                Try
+                    _M.RefreshComputerData()
+                Finally
+                    File.WriteAllText(_F.IniPath, sIni)
+                    Globals.IniSettings.Load()
+                End Try
+            End Using
             Assert.Contains(My.Computer.Name.ToUpper, File.ReadAllText(Path.Combine(_F.Service.DataDir, "computers.xml")))
             Assert.True(File.Exists(Path.Combine(_F.Service.DataDir, "received", "SetCustomerComputerConstraints.txt")))
+            Assert.Matches("\t127\.0\.0\.1,\d+\tMicrosoft SQL Server .*stand-in.*\t0$", File.ReadAllText(Path.Combine(_F.Service.DataDir, "received", "SetCustomerSQLServerVersion.txt")).TrimEnd())
 
             _M.RefreshLicenseData(True)
             Assert.False(File.Exists(Globals.IniSettings.LicenseFilePath))
