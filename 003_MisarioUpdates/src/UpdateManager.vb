@@ -606,11 +606,13 @@ Partial Public Class UpdateManager
     ''' <summary>
     ''' Tells the service about this computer: the computer itself, its licence constraint
     ''' values, the installed product files and, where the site uses a database, its SQL Server.
-    ''' Calls that fail wait in the web-call queue.
+    ''' Calls that fail wait in the web-call queue, which each refresh first replays when the
+    ''' service can be reached.
     ''' </summary>
     Public Sub RefreshComputerData()
         Try
             If Not IsEnrolled Then Exit Sub
+            If CanConnect() Then WebSvcQueue.Flush()
             Dim sComputer As String = My.Computer.Name.ToUpper
             Dim computer As New SpankyWebSvc.CustomerComputer
             computer.CustomerID = Globals.DPDat.CustomerID

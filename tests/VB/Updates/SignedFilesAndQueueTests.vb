@@ -30,7 +30,7 @@ Namespace Updates
         End Sub
 
         <Fact>
-        Public Sub QueuedCallIsReplayedWhenServiceIsBack()
+        Public Sub QueuedCallIsReplayedByTheNextComputerDataRefresh()
             Dim sQueue As String = Globals.IniSettings.WebServiceCallQueuePath
             Dim sReceived As String = Path.Combine(_F.Service.DataDir, "received", "AddProductUpdateDownload.txt")
             _F.Service.Stop()
@@ -42,7 +42,8 @@ Namespace Updates
             Assert.Single(Directory.GetFiles(sQueue, "AddProductUpdateDownload_*.xml"))
             Assert.False(File.Exists(sReceived) AndAlso File.ReadAllText(sReceived).Contains("queued-update"))
 
-            WebSvcQueue.Flush()
+            ' The computer-data refresh that the program schedules replays the queue first.
+            _F.Manager.RefreshComputerData()
             Assert.Empty(Directory.GetFiles(sQueue, "AddProductUpdateDownload_*.xml"))
             Assert.Contains("queued-update", File.ReadAllText(sReceived))
         End Sub
