@@ -47,14 +47,12 @@ Partial Public Class UpdateManager
     End Function
 
     ''' <summary>
-    ''' Checks the service now (bForce: past the cache's refresh interval) and starts downloading
-    ''' what it lists; True when it lists updates not downloaded here yet.
+    ''' Starts downloading what the service lists (bForce: asks the service now, past the cache's
+    ''' refresh interval); True when it lists updates not downloaded here yet.
     ''' </summary>
     Public Function DownloadUpdates(ByVal bForce As Boolean) As Boolean
-        If bForce Then RefreshCacheItem(enumCacheTable.UpdateFiles4)
-        Dim bNew As Boolean = GetUpdatesNotDownloaded().Count > 0
         StartDownloads(bForce)
-        Return bNew
+        Return GetUpdatesNotDownloaded().Count > 0
     End Function
 
     ''' <summary>
@@ -76,13 +74,15 @@ Partial Public Class UpdateManager
 
     ''' <summary>
     ''' One BITS job per update not downloaded yet and not already being downloaded, when the
-    ''' service says it may be downloaded now; one computer of the site at a time.
+    ''' service says it may be downloaded now; one computer of the site at a time. A forced start
+    ''' reads the update list from the service first and downloads without asking.
     ''' </summary>
     Public Sub StartDownloads(Optional ByVal bForce As Boolean = False)
         If Globals.IniSettings.DisableUpdateDownloads OrElse Not IsEnrolled OrElse DownloadManager Is Nothing Then Exit Sub
         Dim svc As SpankyWebSvc.srvSpanky = Nothing
         Try
             If Not Locks.SetLock("StartDownloads", Globals.IniSettings.DownloadLockLifetimeMinutes) Then Exit Sub
+            If bForce Then RefreshCacheItem(enumCacheTable.UpdateFiles4)
             Dim running As New List(Of String)
             For Each job As IJob In DownloadManager.GetListofJobs(JobType.Download)
                 If IsDusUpdateJob(job) Then running.Add(job.DisplayName)

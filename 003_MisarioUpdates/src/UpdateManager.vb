@@ -450,10 +450,10 @@ Partial Public Class UpdateManager
                     If inst.InstallStatus <> enumInstallHistoryStatus.Installed AndAlso Not IsProductInstalled(f.ProductID) AndAlso Not f.ProductNotRequired Then
                         item.Status = enumUpdateStatus.Installed_and_Incomplete_and_Product_Missing
                     End If
-                ElseIf parts.TrueForAll(Function(p) File.Exists(Path.Combine(Globals.IniSettings.UpdatesPath, p.FileName))) Then
-                    item.Status = GetReadyStatus(f, installs)
                 ElseIf InstalledVersion(f.ProductID) = f.Version AndAlso Len(f.Version) > 0 Then
                     item.Status = enumUpdateStatus.Installed_but_Not_By_DUS
+                ElseIf parts.TrueForAll(Function(p) File.Exists(Path.Combine(Globals.IniSettings.UpdatesPath, p.FileName))) Then
+                    item.Status = GetReadyStatus(f, installs)
                 Else
                     Continue For
                 End If

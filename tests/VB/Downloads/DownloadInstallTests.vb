@@ -117,6 +117,55 @@ Namespace Downloads
         End Sub
 
         <Fact>
+        Public Sub CheckForUpdatesFindsAnUpdateNewOnTheService()
+            ' The cached update list is fresh for an hour, so only asking the service finds the new one.
+            Dim sIni As String = File.ReadAllText(_F.IniPath)
+            Dim sList As String = Path.Combine(_F.Service.DataDir, "updatefiles.xml")
+            Dim sOldList As String = File.ReadAllText(sList)
+            Const NewUpdate As String = "a1d0c6e8-3f8e-4b5c-9a1e-000000000102"
+            File.WriteAllText(_F.IniPath, sIni.Replace("CacheMinimumLifetimeMinutes=0.02", "CacheMinimumLifetimeMinutes=60"))
+            Globals.IniSettings.Load()
+            Try
+                _M.ForceCacheRefresh()
+                File.WriteAllText(sList, sOldList.Replace("</ArrayOfCustomerUpdateFile4>", "<CustomerUpdateFile4><AppName>Contoso Charting</AppName><ProductID>6b29fc40-ca47-4d1a-8b5e-9f4a1d7c2e01</ProductID>" &
+                    "<ProductUpdateID>" & NewUpdate & "</ProductUpdateID><FileName>ChartingUpdate_5.2.2.exe</FileName><FileURL>files/ChartingUpdate_5.2.1.exe</FileURL><Version>5.2.2</Version></CustomerUpdateFile4></ArrayOfCustomerUpdateFile4>"))
+                _M.StartDownloads(True)
+                Assert.Contains(_M.DownloadManager.GetListofJobs(Misario.BITS.JobType.Download).Cast(Of Misario.BITS.IJob), Function(j) j.DisplayName = "DUS Update " & NewUpdate)
+            Finally
+                For Each job As Misario.BITS.IJob In _M.DownloadManager.GetListofJobs(Misario.BITS.JobType.Download)
+                    If _M.IsDusBitsJob(job) Then job.Cancel()
+                Next
+                File.WriteAllText(sList, sOldList)
+                File.WriteAllText(_F.IniPath, sIni)
+                Globals.IniSettings.Load()
+                _M.ForceCacheRefresh()
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub ReinstallRunsTheInstallerOfAnUpdateInstalledOutsideDus()
+            ' Charting's version-master file reports the update's version (that of the installer stand-in).
+            Dim sVersionMaster As String = Path.Combine(Globals.IniSettings.LocalSystemPath, "Contoso/Charting/Charting.exe")
+            File.Copy(Path.Combine(_Signed.Dir, "Installer.signed.exe"), sVersionMaster, True)
+            Dim sList As String = Path.Combine(_F.Service.DataDir, "updatefiles.xml")
+            Dim sOldList As String = File.ReadAllText(sList)
+            Dim sReported As String = Received("AddProductUpdateInstallation")
+            File.WriteAllText(sList, sOldList.Replace("<Version>5.2.1</Version>", "<Version>" & System.Diagnostics.FileVersionInfo.GetVersionInfo(sVersionMaster).FileVersion & "</Version>"))
+            Try
+                _M.ForceCacheRefresh()
+                PutUpdateFiles()
+                Assert.Equal(enumUpdateStatus.Installed_but_Not_By_DUS, Item(Charting).Status)
+                _M.InstallUpdate(Item(Charting), enumInstallType.Manual)
+            Finally
+                File.WriteAllText(sList, sOldList)
+                _M.ForceCacheRefresh()
+            End Try
+            Assert.Equal({UpdateNames(0)}, InstalledLog())
+            Assert.Equal(enumUpdateStatus.Installed, Item(Charting).Status)
+            Assert.Contains(Charting, Received("AddProductUpdateInstallation").Substring(sReported.Length))
+        End Sub
+
+        <Fact>
         Public Sub SignatureRules()
             For Each sCase As String() In {New String() {"Installer.signed.exe", "True"}, New String() {"OtherSigner.exe", "False"}, New String() {"Installer.exe", "False"}}
                 Dim sFile As String = Path.Combine(_Updates, "case-" & sCase(0))
