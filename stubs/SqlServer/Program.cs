@@ -211,12 +211,17 @@ namespace SqlServerStandIn
 			return w;
 		}
 
+		static TdsWriter NotLoggedIn()
+		{
+			return Refused(18456, "Login failed: no login was received on this connection.");
+		}
+
 		/// <summary>SQL batch: ALL_HEADERS then the UCS-2 text.</summary>
 		TdsWriter Batch(byte[] msg)
 		{
 			int start = AfterHeaders(msg);
 			string sql = Encoding.Unicode.GetString(msg, start, msg.Length - start);
-			if (_db == null) return Refused(18456, "Login failed: no login was received on this connection.");
+			if (_db == null) return NotLoggedIn();
 			return _db.Run(sql);
 		}
 
@@ -232,7 +237,7 @@ namespace SqlServerStandIn
 			r.UShort();  // option flags
 			if (!proc.EndsWith("sp_executesql", StringComparison.OrdinalIgnoreCase))
 				return Refused(2812, "Could not find stored procedure '" + proc + "'.");
-			if (_db == null) return Refused(18456, "Login failed: no login was received on this connection.");
+			if (_db == null) return NotLoggedIn();
 			string sql = null;
 			var args = new Dictionary<string, object>();
 			for (int i = 0; r.More; i++)

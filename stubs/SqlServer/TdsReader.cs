@@ -8,7 +8,6 @@ namespace SqlServerStandIn
 {
 	class TdsReader
 	{
-		static readonly DateTime Epoch = new DateTime(1900, 1, 1);
 		readonly byte[] _b;
 		int _pos;
 
@@ -109,8 +108,8 @@ namespace SqlServerStandIn
 				case 0x6D: return n == 4 ? BitConverter.ToSingle(b, 0) : (object)BitConverter.ToDouble(b, 0);
 				case 0x6E: return (n == 4 ? BitConverter.ToInt32(b, 0) : (long)BitConverter.ToInt32(b, 0) << 32 | BitConverter.ToUInt32(b, 4)) / 10000m;
 				default:  // DATETIMN: days and minutes (4), or days and 1/300 s (8), since 1900-01-01
-					return n == 4 ? Epoch.AddDays(BitConverter.ToUInt16(b, 0)).AddMinutes(BitConverter.ToUInt16(b, 2))
-						: Epoch.AddDays(BitConverter.ToInt32(b, 0)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(b, 4) / 0.3));
+					return n == 4 ? TdsWriter.Epoch.AddDays(BitConverter.ToUInt16(b, 0)).AddMinutes(BitConverter.ToUInt16(b, 2))
+						: TdsWriter.Epoch.AddDays(BitConverter.ToInt32(b, 0)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(b, 4) / 0.3));
 			}
 		}
 	}

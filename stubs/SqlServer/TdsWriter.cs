@@ -13,7 +13,7 @@ namespace SqlServerStandIn
 	{
 		/// <summary>SQL_Latin1_General_CP1_CI_AS.</summary>
 		internal static readonly byte[] Collation = { 0x09, 0x04, 0xD0, 0x00, 0x34 };
-		static readonly DateTime Epoch = new DateTime(1900, 1, 1);
+		internal static readonly DateTime Epoch = new DateTime(1900, 1, 1);
 		readonly MemoryStream _ms = new MemoryStream();
 
 		public byte[] ToArray() { return _ms.ToArray(); }
