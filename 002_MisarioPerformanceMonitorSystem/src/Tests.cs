@@ -308,14 +308,14 @@ namespace Misario.PerformanceMonitor.System
 				{
 
 					string sTTID = rst.Fields["ttID"].ValueStr;
-					int iTTStatus = rst.Fields["ttStatus"].ValueInt16;
+					int iTTStatus = rst.Fields["ttStatus"].ValueInt32;
 					string sTTDesc = rst.Fields["ttDesc"].ValueStr;
-					int iTTCode = rst.Fields["ttCode"].ValueInt16;
+					int iTTCode = rst.Fields["ttCode"].ValueInt32;
 					decimal decTTAmount = rst.Fields["ttAmount"].ValueDec;
 					DateTime dtTTDate = rst.Fields["ttDate"].ValueDate;
 
 					string sTTDescIDX = rst.Fields["ttDescIndexed"].ValueStr;
-					int iTTCodeIDX = rst.Fields["ttCodeIndexed"].ValueInt16;
+					int iTTCodeIDX = rst.Fields["ttCodeIndexed"].ValueInt32;
 					decimal decTTAmountIDX = rst.Fields["ttAmountIndexed"].ValueDec;
 					DateTime dtTTDateIDX = rst.Fields["ttDateIndexed"].ValueDate;
 

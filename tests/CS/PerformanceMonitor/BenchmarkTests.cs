@@ -76,6 +76,8 @@ namespace Misario.Tests.CS.PerformanceMonitor
 		public void RecordsetReadTimesRowsReadBack()
 		{
 			Assert.True(new Benchmarks().TestRecordsetRead(2, 20) > 0);
+			// Row codes run up to the row count, past what a 16-bit integer holds.
+			Assert.True(new Benchmarks().TestRecordsetRead(1, short.MaxValue + 2) > 0);
 			Assert.Empty(_Handled);
 		}
 
