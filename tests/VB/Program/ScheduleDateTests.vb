@@ -5,7 +5,7 @@ Imports Misario.Updates
 Namespace Program
 
     ''' <summary>
-    ''' The next-occurrence date rules of frmMain.4 that place the automatic install task. They read
+    ''' The next-occurrence date rules of frmMain.Scheduling that place the automatic install task. They read
     ''' the clock, so each expectation is worked out from the same minute the rule saw.
     ''' </summary>
     Public Class ScheduleDateTests
