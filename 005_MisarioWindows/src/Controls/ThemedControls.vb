@@ -101,7 +101,7 @@ Namespace Controls
                 ' The text area is the client area minus Padding. For example, a 100x30 client
                 ' with Padding 5 on every side gives a box at (5,5) sized 90x20. The Rectangle
                 ' widens to a RectangleF for DrawString.
-                Dim _RectangleF As New Rectangle( _
+                Dim _TextRectangle As New Rectangle( _
                         ClientRectangle.Left + Padding.Left, _
                         ClientRectangle.Top + Padding.Top, _
                         ClientRectangle.Width - (Padding.Left + Padding.Right), _
@@ -142,7 +142,7 @@ Namespace Controls
                 ' On this path the text is always drawn with the system window text brush, so
                 ' ForeColor is not used. MyBase.OnPaint is not called either, so Paint event
                 ' handlers are not raised.
-                e.Graphics.DrawString(Me.Text, Me.Font, SystemBrushes.WindowText, _RectangleF, _StringFormat)
+                e.Graphics.DrawString(Me.Text, Me.Font, SystemBrushes.WindowText, _TextRectangle, _StringFormat)
 
                 ' StringFormat holds a GDI+ object, so it is released once the text is drawn.
                 _StringFormat.Dispose()

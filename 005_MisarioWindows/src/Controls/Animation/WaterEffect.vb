@@ -192,15 +192,15 @@ Public Class WaterEffect
             Dim xx As Integer
             Dim yy As Integer
             Dim radius As Integer = 10
-            Dim rsqr As Double
+            Dim distance As Double
 
             For xx = -radius To radius
                 For yy = -radius To radius
                     ' The last row and column are excluded, but row and column 0 can be written.
                     If x + xx >= 0 AndAlso x + xx < _WaveWidth - 1 AndAlso y + yy >= 0 AndAlso y + yy < _WaveHeight - 1 Then
-                        rsqr = System.Math.Sqrt(xx * xx + yy * yy)
-                        If rsqr < radius Then
-                            _Waves(x + xx, y + yy, _ActiveBuffer) = CType(System.Math.Cos(rsqr * System.Math.PI / radius) * height, Int16)
+                        distance = System.Math.Sqrt(xx * xx + yy * yy)
+                        If distance < radius Then
+                            _Waves(x + xx, y + yy, _ActiveBuffer) = CType(System.Math.Cos(distance * System.Math.PI / radius) * height, Int16)
                         End If
                     End If
                 Next
@@ -229,7 +229,7 @@ Public Class WaterEffect
                 _Control.Controls.Add(pb)
                 pb.BringToFront()
 
-                pb.Image = CType(Forms.FormsHelpers.ClientAreaToBitmap(_Control), Image)
+                pb.Image = Forms.FormsHelpers.ClientAreaToBitmap(_Control)
                 pb.Dock = DockStyle.Fill
                 pb.Visible = True
 

@@ -21,9 +21,7 @@ Public Class NamedColorsListBox
             ' computed.
             If Misario.Utility.Graphics.GraphicsHelpers.ColorsEqual(c1, c2) Then Return 0
 
-            Dim hsb1 As Color = c1
-
-            Dim hue1 As Single = hsb1.GetHue
+            Dim hue1 As Single = c1.GetHue
             Dim hue2 As Single = c2.GetHue
 
 
@@ -34,7 +32,7 @@ Public Class NamedColorsListBox
             End If
 
 
-            Dim sat1 As Single = hsb1.GetSaturation
+            Dim sat1 As Single = c1.GetSaturation
             Dim sat2 As Single = c2.GetSaturation
 
 
@@ -45,7 +43,7 @@ Public Class NamedColorsListBox
             End If
 
 
-            Dim bri1 As Single = hsb1.GetBrightness
+            Dim bri1 As Single = c1.GetBrightness
             Dim bri2 As Single = c2.GetBrightness
 
 

@@ -28,7 +28,7 @@ Partial Public Class PaletteColorPicker
     Private Declare Auto Function PeekMessage Lib "user32.dll" (<[In](), Out()> ByRef lpMsg As MSG, ByVal hwnd As HandleRef, ByVal msgMin As Integer, ByVal msgMax As Integer, ByVal _
        remove As Integer) As Boolean
 
-    Private m_bCustomColors() As Color = { _
+    Private m_aCustomColors() As Color = { _
         Color.White, Color.White, Color.White, Color.White, _
         Color.White, Color.White, Color.White, Color.White, _
         Color.White, Color.White, Color.White, Color.White, _
@@ -265,13 +265,13 @@ Partial Public Class PaletteColorPicker
     <System.ComponentModel.Browsable(False), System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden)> _
     Public Property CustomColors() As Color()
         Get
-            Return m_bCustomColors
+            Return m_aCustomColors
         End Get
         Set(ByVal value As Color())
             ' This only replaces the array. Cells keep their old colours until RefreshCustomColors
             ' is called. The getter returns the same array the control writes to, so changes made
             ' on either side are shared.
-            m_bCustomColors = value
+            m_aCustomColors = value
         End Set
     End Property
 
@@ -336,10 +336,10 @@ Partial Public Class PaletteColorPicker
                 If col <= 5 Then
                     cellColor = m_cPalette(row)(col)
                 Else
-                    ' Custom slots take m_bCustomColors in outer-then-inner order, so the slot at
+                    ' Custom slots take m_aCustomColors in outer-then-inner order, so the slot at
                     ' (row, col) holds index row * 2 + (col - 6). For example, (3, 7) is index 7.
                     ' RefreshCustomColors walks the same order and must stay in step with this.
-                    cellColor = m_bCustomColors(customCount)
+                    cellColor = m_aCustomColors(customCount)
                     customCount += 1
                 End If
 
@@ -381,7 +381,7 @@ HandleError:
         On Error GoTo HandleError
 
         Dim i As Integer = 0
-        ' m_bCustomColors must hold at least 16 entries. A shorter array set through CustomColors
+        ' m_aCustomColors must hold at least 16 entries. A shorter array set through CustomColors
         ' fails on indexing and goes to the error handler.
         For row As Integer = 0 To 7
             For col As Integer = 6 To 7
@@ -389,8 +389,8 @@ HandleError:
                 ' A fully transparent entry is made opaque with the same RGB and written back into
                 ' the array, which is the same array CustomColors returns. For example, (0, 10,
                 ' 20, 30) becomes (255, 10, 20, 30), and Color.Empty becomes opaque black.
-                If Me.m_bCustomColors(i).A = 0 Then Me.m_bCustomColors(i) = Color.FromArgb(255, Me.m_bCustomColors(i).R, Me.m_bCustomColors(i).G, Me.m_bCustomColors(i).B)
-                cell.Color = Me.m_bCustomColors(i)
+                If Me.m_aCustomColors(i).A = 0 Then Me.m_aCustomColors(i) = Color.FromArgb(255, Me.m_aCustomColors(i).R, Me.m_aCustomColors(i).G, Me.m_aCustomColors(i).B)
+                cell.Color = Me.m_aCustomColors(i)
                 i = i + 1
             Next
         Next
@@ -441,7 +441,7 @@ HandleError:
 
 
         ' No drag starts unless the left button was pressed on a cell in OnMouseDown.
-        If e.Button <> MouseButtons.Left OrElse CBool(m_pDragBox.Equals(Rectangle.Empty)) Then Exit Sub
+        If e.Button <> MouseButtons.Left OrElse m_pDragBox.Equals(Rectangle.Empty) Then Exit Sub
 
         If Not m_pDragBox.Contains(e.Location) Then
             ' The ColorCell itself is the drag data. OnDragOver and OnDragDrop look for this type
@@ -701,7 +701,7 @@ HandleError:
             cell.Color = ctlUI.SelectedColor
             ' The colour is stored at CustomIndex so the CustomColors array stays in step with the
             ' grid.
-            Me.m_bCustomColors(cell.CustomIndex) = cell.Color
+            Me.m_aCustomColors(cell.CustomIndex) = cell.Color
             Me.RefreshBackBuffer()
 
             Me.SelectedCell = cell
@@ -739,7 +739,7 @@ HandleError:
                 ' data.
                 cell.Color = m_pDraggingCell.Color
                 ' The colour is written back so CustomColors reflects the dropped colour.
-                m_bCustomColors(cell.CustomIndex) = cell.Color
+                m_aCustomColors(cell.CustomIndex) = cell.Color
                 Me.RefreshBackBuffer()
                 Me.SelectedCell = cell
                 Me.OnColorSelected()

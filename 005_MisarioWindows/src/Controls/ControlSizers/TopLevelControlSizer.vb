@@ -44,10 +44,10 @@ Namespace Controls.ControlSizers
                 ' The axis with the larger relative change drives, and the other follows the
                 ' ratio. For example, previous 400x300 now 500x310 gives deltas 0.25 and 0.033, so
                 ' the height becomes 500 / (4/3) = 375.
-                Dim dUpDelta As Single = System.Math.Abs(CSng(CDbl(_Control.Size.Width) / CDbl(_PreviousSize.Width) - 1))
-                Dim dDownDelta As Single = System.Math.Abs(CSng(CDbl(_Control.Size.Height) / CDbl(_PreviousSize.Height) - 1))
+                Dim widthDelta As Single = System.Math.Abs(CSng(CDbl(_Control.Size.Width) / CDbl(_PreviousSize.Width) - 1))
+                Dim heightDelta As Single = System.Math.Abs(CSng(CDbl(_Control.Size.Height) / CDbl(_PreviousSize.Height) - 1))
 
-                If dUpDelta > dDownDelta Then
+                If widthDelta > heightDelta Then
                     _Control.Size = New Size(_Control.Size.Height * _AspectRatio, _Control.Size.Height)
                 Else
                     _Control.Size = New Size(_Control.Size.Width, _Control.Size.Width / _AspectRatio)

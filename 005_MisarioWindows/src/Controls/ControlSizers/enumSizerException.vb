@@ -15,8 +15,8 @@ Namespace Controls.ControlSizers
         DontModifySize = (2 ^ 4)
         DontModifyFontSize = (2 ^ 5)
         DontModifyPosition = (2 ^ 6)
-        ResizeSyncfustionGridRows = (2 ^ 7)
-        ResizeSyncfustionGridColsBasedOnPercentRatio = (2 ^ 8)
+        ResizeSyncfusionGridRows = (2 ^ 7)
+        ResizeSyncfusionGridColsBasedOnPercentRatio = (2 ^ 8)
     End Enum
 
 End Namespace
