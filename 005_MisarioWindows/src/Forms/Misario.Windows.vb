@@ -181,7 +181,7 @@ Namespace Forms
 							' Int64 argument, which ends the search through the handler and
 							' returns False.
 							If CType(objItemData, IComparable).CompareTo(DirectCast(DirectCast(objList.Items(iIndex), ListBoxItem).Value, IComparable)) = 0 Then bSelected = True
-						ElseIf CType(objItemData, Object).Equals(DirectCast(objList.Items(iIndex), ListBoxItem).Value) Then
+						ElseIf objItemData.Equals(DirectCast(objList.Items(iIndex), ListBoxItem).Value) Then
 							bSelected = True
 						End If
 						If bSelected Then
@@ -411,10 +411,10 @@ Namespace Forms
 
 		Public Shared Sub DisableCloseButton(ByVal frm As Form)
 			On Error Resume Next
-			' &HF060 is the system Close command. Disabling it in the window's system menu also
-			' disables the title bar close button.
+			' Disabling the system Close command in the window's system menu also disables the title
+			' bar close button.
 			Dim hMenu As IntPtr = Utility.Win32.Unmanaged.GetSystemMenu(frm.Handle.ToInt32, Utility.Win32.Unmanaged.FALSE)
-			Utility.Win32.Unmanaged.EnableMenuItem(hMenu, &HF060, Utility.Win32.Unmanaged.MF_DISABLED)
+			Utility.Win32.Unmanaged.EnableMenuItem(hMenu, Utility.Win32.Unmanaged.SC_CLOSE, Utility.Win32.Unmanaged.MF_DISABLED)
 		End Sub
 
 		Public Shared Sub CenterForm(ByVal frmInput As Form)
@@ -560,7 +560,7 @@ Namespace Forms
 					' CType rounds half to even, so "2.5" gives 2 and "3.5" gives 4.
 					Return CType(Me._Value, Integer)
 				Else
-					Return CType(0, Integer)
+					Return 0
 				End If
 			End Get
 		End Property
@@ -570,7 +570,7 @@ Namespace Forms
 				If IsNumeric(Me._Value) Then
 					Return CType(Me._Value, Byte)
 				Else
-					Return CType(0, Byte)
+					Return 0
 				End If
 			End Get
 		End Property
@@ -580,7 +580,7 @@ Namespace Forms
 				Try
 					Return CType(Me._Value, Boolean)
 				Catch ex As Exception
-					Return CType(False, Boolean)
+					Return False
 				End Try
 			End Get
 		End Property
@@ -595,7 +595,7 @@ Namespace Forms
 		End Property
 
 		Public Overrides Function ToString() As String Implements IListboxItem.ToString
-			Return CStr(Me._Text)
+			Return Me._Text
 		End Function
 
 

@@ -83,7 +83,7 @@ Namespace Controls.Animation
 						Return
 					End If
 
-					Dim newLocation As New PointF(CSng(_Form.Left + _XVelocity), CSng(_Form.Top + _YVelocity))
+					Dim newLocation As New PointF(_Form.Left + _XVelocity, _Form.Top + _YVelocity)
 
 					If newLocation.X < _ParentClientRectangle.Left Then
 						newLocation.X = _ParentClientRectangle.Left

@@ -63,7 +63,7 @@ Public Class PlasmaEffect
             End If
             ' TickCount counts milliseconds, so at 40 frames per second the palette shifts by
             ' about 25 entries per frame.
-            Dim iTime As Integer = Convert.ToInt32(Environment.TickCount())
+            Dim iTime As Integer = Environment.TickCount
             'process this effect
             For x As Integer = 0 To _FastBitmapWorking.Width - 1
                 For y As Integer = 0 To _FastBitmapWorking.Height - 1
