@@ -170,10 +170,10 @@ Public Class Globals
 
             If Not aryDowntimes Is Nothing Then
                 Dim dtNow As DateTime = DataHelpers.DateNow
-                For Each dtModel As ServerDownTime In aryDowntimes
-                    If dtModel.StartTime <= dtNow AndAlso dtModel.EndTime >= dtNow Then
-                        sDownTimeDescription = dtModel.Description
-                        dtEndTime = dtModel.EndTime
+                For Each downTime As ServerDownTime In aryDowntimes
+                    If downTime.StartTime <= dtNow AndAlso downTime.EndTime >= dtNow Then
+                        sDownTimeDescription = downTime.Description
+                        dtEndTime = downTime.EndTime
                         Return True
                     End If
                 Next
@@ -524,7 +524,7 @@ Public Class Globals
     Private Shared Function ServiceCertificateValidationCallback(ByVal sender As Object, ByVal certificate As System.Security.Cryptography.X509Certificates.X509Certificate, ByVal chain As System.Security.Cryptography.X509Certificates.X509Chain, ByVal sslPolicyErrors As System.Net.Security.SslPolicyErrors) As Boolean
 
         Try
-            Dim sIssuer As String = certificate.Issuer.ToString
+            Dim sIssuer As String = certificate.Issuer
 
 #If DEBUG Then
             System.Diagnostics.Debug.Print("serviceCertificateValidationCallback (" & sIssuer & ")")

@@ -18,11 +18,11 @@ Friend MustInherit Class ObjectInfo
         Dim sName As String = If((iIndex >= 0), type.Name.Substring(0, iIndex), type.Name)
         sName += "(Of "
         Dim bFirstArg As Boolean = True
-        For Each generType As Type In type.GetGenericArguments
+        For Each argType As Type In type.GetGenericArguments
             If Not bFirstArg Then sName = sName + ","
-            sName += UnmangledTypeName(generType)
+            sName += UnmangledTypeName(argType)
             bFirstArg = False
-        Next generType
+        Next argType
         sName += ")"
         Return sName
     End Function

@@ -107,7 +107,7 @@ Public Class RegisterStep1
     End Sub
 
     Private Sub RegisterStep1_ValidateStep(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.ValidateStep
-        Dim res As Misario.Web.Services.SpankyWebSvc.srvSpanky = Nothing
+        Dim svc As Misario.Web.Services.SpankyWebSvc.srvSpanky = Nothing
         Try
             ' Cancel is set first so that every early exit and every caught exception keeps the
             ' wizard on this step. Only a customer found by the lookup clears it.
@@ -131,10 +131,10 @@ Public Class RegisterStep1
             End If
             ' If no service instance is returned, c stays Nothing and the user sees the "could not
             ' find a record" message.
-            res = Globals.GetWebSvcInstance(False)
+            svc = Globals.GetWebSvcInstance(False)
             Dim c As Misario.Web.Services.SpankyWebSvc.Customer = Nothing
-            If res IsNot Nothing Then
-                c = res.GetCustomerByAcctInfo(txtAccountNumber.Text, txtName.Text, txtAddress.Text, txtCity.Text, _
+            If svc IsNot Nothing Then
+                c = svc.GetCustomerByAcctInfo(txtAccountNumber.Text, txtName.Text, txtAddress.Text, txtCity.Text, _
                                 txtState.Text, txtPostalCode.Text, txtCountry.Text)
             End If
             ' The customer must come back with a non-empty ID and Name. It is handed to the next
@@ -151,9 +151,9 @@ Public Class RegisterStep1
             Exceptions.ExceptionHandler.HandleException(ex)
         Finally
             ' The service client is closed on every path, including failures and early exits.
-            If res IsNot Nothing Then
-                Web.Services.WebSvcHelpers.CloseSpankyWebSvc(res)
-                res = Nothing
+            If svc IsNot Nothing Then
+                Web.Services.WebSvcHelpers.CloseSpankyWebSvc(svc)
+                svc = Nothing
             End If
         End Try
     End Sub

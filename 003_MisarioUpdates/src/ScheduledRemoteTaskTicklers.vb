@@ -11,9 +11,9 @@ Public Class ScheduledRemoteTaskTicklers
 
             Dim files() As String = System.IO.Directory.GetFiles(Globals.IniSettings.RemoteTaskTicklerPath, "*.xml")
             For Each file As String In files
-                Dim spank As New Misario.Updates.ScheduledRemoteTaskTickler
-                If spank.LoadByFileName(file) = True Then
-                    Me.Add(spank)
+                Dim tickler As New Misario.Updates.ScheduledRemoteTaskTickler
+                If tickler.LoadByFileName(file) = True Then
+                    Me.Add(tickler)
                 End If
             Next
             Return True

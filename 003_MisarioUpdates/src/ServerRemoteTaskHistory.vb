@@ -9,9 +9,9 @@ Public Class ServerRemoteTaskHistory
         Try
             Dim files() As String = System.IO.Directory.GetFiles(Globals.IniSettings.ServerRemoteTaskHistoryPath, "*.xml")
             For Each file As String In files
-                Dim spank As New Misario.Updates.RemoteTaskHistoryItem(Misario.Updates.enumRemoteTaskHistoryType.Server)
-                If spank.LoadByFileName(file) = True Then
-                    Me.Add(spank.ID, spank)
+                Dim item As New Misario.Updates.RemoteTaskHistoryItem(Misario.Updates.enumRemoteTaskHistoryType.Server)
+                If item.LoadByFileName(file) = True Then
+                    Me.Add(item.ID, item)
                 End If
             Next
             Return True

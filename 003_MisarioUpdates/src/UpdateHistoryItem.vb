@@ -213,37 +213,37 @@ Public Class UpdateHistoryItem
     <Xml.Serialization.XmlIgnoreAttribute()>
     Public ReadOnly Property StatusDescription As String
         Get
-            Dim s_ As String = ""
+            Dim sDescription As String = ""
             ' Installed_and_Unreleased and Not_Installed_and_Unreleased show the same text.
             ' Use Installed to tell them apart. Case Else covers None and any status without
             ' its own case.
             Select Case Me._Status
                 Case enumUpdateStatus.Installed
-                    s_ = "Installed Ok"
+                    sDescription = "Installed Ok"
                 Case enumUpdateStatus.Installed_and_Incomplete
-                    s_ = "Installation incomplete"
+                    sDescription = "Installation incomplete"
                 Case enumUpdateStatus.Installed_and_Incomplete_and_Product_Missing
-                    s_ = "Installation incomplete and product missing"
+                    sDescription = "Installation incomplete and product missing"
                 Case enumUpdateStatus.Installed_and_Unreleased
-                    s_ = "Unreleased, deprecated or unrecognized"
+                    sDescription = "Unreleased, deprecated or unrecognized"
                 Case enumUpdateStatus.Installed_but_Not_By_DUS
-                    s_ = "Not installed by DUS"
+                    sDescription = "Not installed by DUS"
                 Case enumUpdateStatus.Not_Installed_and_Prerequisites_Missing
-                    s_ = "Prerequisite(s) not met"
+                    sDescription = "Prerequisite(s) not met"
                 Case enumUpdateStatus.Not_Installed_and_Product_Missing
-                    s_ = "Product missing"
+                    sDescription = "Product missing"
                 Case enumUpdateStatus.Not_Installed_and_Unreleased
-                    s_ = "Unreleased, deprecated or unrecognized"
+                    sDescription = "Unreleased, deprecated or unrecognized"
                 Case enumUpdateStatus.Not_Installed_Bad_Signature
-                    s_ = "Bad or missing digital signature"
+                    sDescription = "Bad or missing digital signature"
                 Case enumUpdateStatus.Ready_To_Install
-                    s_ = "Ready to install"
+                    sDescription = "Ready to install"
                 Case enumUpdateStatus.Ready_To_Install_By_Support
-                    s_ = "Ready to install by Support"
+                    sDescription = "Ready to install by Support"
                 Case Else
-                    s_ = "Unknown"
+                    sDescription = "Unknown"
             End Select
-            Return s_
+            Return sDescription
         End Get
     End Property
     <Xml.Serialization.XmlIgnoreAttribute()>

@@ -16,9 +16,9 @@ Public Class WebSvcQueue
     Public Shared Function AddCall(methodName As String, Optional ByVal params() As Object = Nothing) As Boolean
         Dim bResult As Boolean
         Try
-            Dim call1 As New WebSvcCall(methodName, params)
-            If Not call1.Execute() Then
-                call1.Save()
+            Dim oCall As New WebSvcCall(methodName, params)
+            If Not oCall.Execute() Then
+                oCall.Save()
             Else
                 bResult = True
             End If

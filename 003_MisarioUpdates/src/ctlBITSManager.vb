@@ -175,9 +175,9 @@ Public Class ctlBITSManager
             ' Returns an empty string when the total is 0 or the transfer is finished. Example:
             ' 5242880 of 20971520 bytes gives "5.0/20.0 MB [25%]".
             If cTotalBytes > 0 AndAlso cTotalBytes <> cBytesTransferred Then
-                Dim idx As Integer = CInt(cBytesTransferred / cTotalBytes * 100)
+                Dim iPercent As Integer = CInt(cBytesTransferred / cTotalBytes * 100)
 
-                strPercent = String.Format("{0:0.0}/{1:0.0} MB [{2}%]", cBytesTransferred / 1024 / 1024, cTotalBytes / 1024 / 1024, idx)
+                strPercent = String.Format("{0:0.0}/{1:0.0} MB [{2}%]", cBytesTransferred / 1024 / 1024, cTotalBytes / 1024 / 1024, iPercent)
 
             End If
             Return strPercent

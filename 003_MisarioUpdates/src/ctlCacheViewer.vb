@@ -37,7 +37,7 @@ Public Class ctlCacheViewer
                 Exit Sub
             End If
 
-            Dim population As enumCacheTable() = DirectCast([Enum].GetValues(GetType(enumCacheTable)), enumCacheTable())
+            Dim tables As enumCacheTable() = DirectCast([Enum].GetValues(GetType(enumCacheTable)), enumCacheTable())
             ' Keyed by enum name, so the list shows items alphabetically rather than in enum value
             ' order.
             Dim sl As New SortedList
@@ -47,7 +47,7 @@ Public Class ctlCacheViewer
             lvCacheItems.Items.Clear()
             lvCacheItems.BeginUpdate()
 
-            For Each ct As enumCacheTable In population
+            For Each ct As enumCacheTable In tables
                 sl.Add(ct.ToString, ct)
             Next
 

@@ -150,10 +150,10 @@ Public Class ctlCustomerInfo
 
     Private Sub PopulateCustCodeFields(ByVal CustomerCode As String)
         Try
-            Dim CustName() As String = Split(CustomerCode, "-")
+            Dim codeParts() As String = Split(CustomerCode, "-")
             ' Only an ID that splits into exactly eight parts is shown. Otherwise only the first
             ' box is cleared and boxes 2 to 8 keep their previous text.
-            If CustName.Length = 8 Then
+            If codeParts.Length = 8 Then
                 Dim i As Integer = 0
                 Dim lbl As Label = Nothing
                 While i < 8
@@ -169,7 +169,7 @@ Public Class ctlCustomerInfo
                     End Select
                     If Not IsNothing(lbl) Then
                         With lbl
-                            .Text = UCase(CustName(i))
+                            .Text = UCase(codeParts(i))
                         End With
                     End If
                     i += 1

@@ -123,7 +123,7 @@ Public Class ctlDownloadHistory
             _History.Load(enumDownloadType.Any)
 
             ' An ascending date sort followed by a reverse lists the newest downloads first.
-            _History.Sort(New IByDateHistoryComparer)
+            _History.Sort(New ByDateHistoryComparer)
             _History.Reverse()
 
             RefreshHistory()
@@ -133,7 +133,7 @@ Public Class ctlDownloadHistory
 
     End Sub
 
-    Private Class IByDateHistoryComparer
+    Private Class ByDateHistoryComparer
         Implements IComparer(Of DownloadHistoryItem)
 
         Public Function Compare(ByVal x As DownloadHistoryItem, ByVal y As DownloadHistoryItem) As Integer Implements System.Collections.Generic.IComparer(Of DownloadHistoryItem).Compare
