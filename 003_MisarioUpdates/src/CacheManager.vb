@@ -159,7 +159,7 @@ Public Class CacheItem : Inherits CacheItem(Of enumCacheTable, CacheDataWrapper)
             ' reading it back gives no data.
             writer.WriteStartElement("Data")
             If Not _Data Is Nothing AndAlso Not _Data.Object Is Nothing Then
-                writer.WriteAttributeString("type", _Data.Object.GetType.AssemblyQualifiedName.ToString)
+                writer.WriteAttributeString("type", _Data.Object.GetType.AssemblyQualifiedName)
                 Dim oSerializer As XmlSerializer = New XmlSerializer(_Data.Object.GetType)
                 oSerializer.Serialize(writer, _Data.Object)
             End If

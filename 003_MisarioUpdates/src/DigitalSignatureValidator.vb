@@ -16,7 +16,7 @@ Public Class DigitalSignatureValidator
     Private _LastValidationResult As Boolean = False
     Private _LastValidationDate As Date = NullDate()
     Private _LastValidationComputer As String = My.Computer.Name
-    Private _FailureReason As Utility.Crypto.Authenticode.enumAuthenticodeFailureReason = 0
+    Private _FailureReason As Utility.Crypto.Authenticode.enumAuthenticodeFailureReason = Utility.Crypto.Authenticode.enumAuthenticodeFailureReason.None
     Private _ElapsedSeconds As Double = 0
 
     Private Shared _Crypto As Utility.Crypto.Symmetric
@@ -125,7 +125,7 @@ Public Class DigitalSignatureValidator
             End If
 
             _LastValidationResult = False
-            _FailureReason = 0
+            _FailureReason = Utility.Crypto.Authenticode.enumAuthenticodeFailureReason.None
             _ElapsedSeconds = 0
             If Globals.IniSettings.DisableDigitalSignatureVerification Then
                 _LastValidationResult = True

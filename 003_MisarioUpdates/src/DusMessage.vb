@@ -273,24 +273,16 @@ Public Class Message
     End Function
 
     Function SaveToActive() As Boolean
-        Dim f As String = ActiveFileName
-
-        Return Save(f)
+        Return Save(ActiveFileName)
     End Function
     Function SaveToExpired() As Boolean
-        Dim f As String = ExpiredFileName
-
-        Return Save(f)
+        Return Save(ExpiredFileName)
     End Function
     Function DeleteFromActive() As Boolean
-        Dim f As String = ActiveFileName
-
-        Return Delete(f)
+        Return Delete(ActiveFileName)
     End Function
     Function DeleteFromExpired() As Boolean
-        Dim f As String = ExpiredFileName
-
-        Return Delete(f)
+        Return Delete(ExpiredFileName)
     End Function
 
     ''' <summary>

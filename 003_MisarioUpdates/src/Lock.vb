@@ -146,8 +146,7 @@ Imports Misario.Utility.Data
     End Function
 
     Public Function LoadByID(ByVal sID As String) As Boolean
-        Dim sLockFile As String = Locks.GetLockFileNameByID(sID)
-        Return LoadByFileName(sLockFile)
+        Return LoadByFileName(Locks.GetLockFileNameByID(sID))
     End Function
 
     ''' <summary>

@@ -115,12 +115,12 @@ Public Class WebSvcCall
         Try
             If Len(sFileName) > 0 Then
                 If IOHelpers.FileExists(sFileName, SupportMode) Then
-                    Dim call1 As WebSvcCall = GetSignedObjectFromFile(Of WebSvcCall)(sFileName)
-                    If call1 IsNot Nothing Then
-                        _MethodName = call1.MethodName
-                        _ComputerName = call1.ComputerName
-                        _Params = call1.Params
-                        _DateTime = call1.DateTime
+                    Dim loaded As WebSvcCall = GetSignedObjectFromFile(Of WebSvcCall)(sFileName)
+                    If loaded IsNot Nothing Then
+                        _MethodName = loaded.MethodName
+                        _ComputerName = loaded.ComputerName
+                        _Params = loaded.Params
+                        _DateTime = loaded.DateTime
                         ' Recording the path makes FileName, Delete and Save act on the loaded
                         ' file instead of a newly built name.
                         _FileName = sFileName
@@ -183,32 +183,32 @@ Public Class WebSvcCall
             Dim doc As New XmlDocument
             Dim oParams As New List(Of Object)
             doc.Load(reader)
-            Dim node1 As XmlNode = doc.SelectSingleNode("//WebSvcCall")
-            Dim node2 As XmlNode
-            If Not node1 Is Nothing Then
-                node2 = node1.Attributes.GetNamedItem("MethodName")
-                If Not node2 Is Nothing Then
-                    _MethodName = node2.Value
+            Dim root As XmlNode = doc.SelectSingleNode("//WebSvcCall")
+            Dim attr As XmlNode
+            If Not root Is Nothing Then
+                attr = root.Attributes.GetNamedItem("MethodName")
+                If Not attr Is Nothing Then
+                    _MethodName = attr.Value
                 End If
-                node2 = node1.Attributes.GetNamedItem("ComputerName")
-                If Not node2 Is Nothing Then
-                    _ComputerName = node2.Value
+                attr = root.Attributes.GetNamedItem("ComputerName")
+                If Not attr Is Nothing Then
+                    _ComputerName = attr.Value
                 End If
-                node2 = node1.Attributes.GetNamedItem("DateTime")
-                If Not node2 Is Nothing Then
-                    _DateTime = DataHelpers.FromUTCTimeString(node2.Value)
+                attr = root.Attributes.GetNamedItem("DateTime")
+                If Not attr Is Nothing Then
+                    _DateTime = DataHelpers.FromUTCTimeString(attr.Value)
                 End If
                 ' "//Param" matches every Param element in the loaded document, whatever its
                 ' parent.
-                Dim nodes As XmlNodeList = node1.SelectNodes("//Param")
+                Dim nodes As XmlNodeList = root.SelectNodes("//Param")
                 If Not nodes Is Nothing Then
                     For Each node As XmlNode In nodes
-                        node2 = node.Attributes.GetNamedItem("type")
-                        If Not node2 Is Nothing AndAlso Len(node2.Value) > 0 Then
+                        attr = node.Attributes.GetNamedItem("type")
+                        If Not attr Is Nothing AndAlso Len(attr.Value) > 0 Then
                             ' A Param whose type attribute is missing, cannot be resolved, or
                             ' has no child element is skipped. The result can therefore hold
                             ' fewer parameters than were written.
-                            Dim oType As Type = Type.GetType(node2.Value)
+                            Dim oType As Type = Type.GetType(attr.Value)
                             If Not oType Is Nothing AndAlso node.ChildNodes.Count > 0 Then
                                 Dim nodeReader As New XmlNodeReader(node.ChildNodes(0))
                                 Dim serializer As New XmlSerializer(oType)
@@ -244,7 +244,7 @@ Public Class WebSvcCall
                     writer.WriteStartElement("Param")
                     ' The assembly-qualified name lets ReadXml resolve the exact type again
                     ' with Type.GetType.
-                    writer.WriteAttributeString("type", oParam.GetType.AssemblyQualifiedName.ToString)
+                    writer.WriteAttributeString("type", oParam.GetType.AssemblyQualifiedName)
                     Dim serializer As New XmlSerializer(oParam.GetType)
                     serializer.Serialize(writer, oParam)
                     writer.WriteEndElement()

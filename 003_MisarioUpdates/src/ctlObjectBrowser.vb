@@ -44,8 +44,7 @@ Public Class ctlObjectBrowser
             For Each propertyInfo As Reflection.PropertyInfo In objInfo.Object.GetType().GetProperties(Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance)
                 ' Indexed properties are skipped because they cannot be read without arguments.
                 If propertyInfo.GetIndexParameters.Length = 0 Then
-                    Dim propInfo As ObjectInfo = New PropertyObjectInfo(objInfo.Object, propertyInfo)
-                    objInfos.Add(propInfo)
+                    objInfos.Add(New PropertyObjectInfo(objInfo.Object, propertyInfo))
                 End If
             Next propertyInfo
             ' Only the properties are sorted; enumerated items stay first, in enumeration order.
