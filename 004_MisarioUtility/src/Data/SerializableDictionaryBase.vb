@@ -143,18 +143,18 @@ Namespace Data
 
             ' Runs before any child element because it may write an xmlns attribute, which can
             ' only be written while the start tag is still open.
-            Dim strNamedspace = GetQualifiedName([Namespace], writer)
-            writer.WriteAttributeString("xsi", "type", "http://www.w3.org/2001/XMLSchema-instance", strNamedspace)
+            Dim sQualifiedName = GetQualifiedName([Namespace], writer)
+            writer.WriteAttributeString("xsi", "type", "http://www.w3.org/2001/XMLSchema-instance", sQualifiedName)
 
             For Each key As K In Me.Keys
 
                 writer.WriteStartElement("item")
                 writer.WriteStartElement("key")
-                keySerializer.Serialize(writer, DirectCast(key, Object))
+                keySerializer.Serialize(writer, key)
                 writer.WriteEndElement()
                 writer.WriteStartElement("value")
                 Dim value As T = MyBase.Item(key)
-                valueSerializer.Serialize(writer, DirectCast(value, Object))
+                valueSerializer.Serialize(writer, value)
                 writer.WriteEndElement()
                 writer.WriteEndElement()
 

@@ -101,8 +101,8 @@ Public Class HsbColor
         End If
 
         ' Calculate Color Difference
-        delMax = CInt(max - min)
-        Dim S2 As Integer = CInt(max + min)
+        delMax = max - min
+        Dim S2 As Integer = max + min
 
         ' Calculate Brightness Value
         result.B = max / 255.0#
@@ -113,7 +113,7 @@ Public Class HsbColor
         Else
             ' For RGB (200,100,50), max is 200 and min is 50, so S = 150/200 = 0.75 and B =
             ' 200/255.
-            result.S = CDbl(delMax) / CDbl(max)
+            result.S = delMax / max
         End If
 
         ' Calculate Hue Value
@@ -157,56 +157,56 @@ ErrorHandler:
     'HSB to RGB
     Public Function ToRGB() As System.Drawing.Color
         On Error GoTo ErrorHandler
-        Dim HexBrightness As Integer = 0
-        Dim Saturation As Integer = 0
+        Dim maxChannel As Integer = 0
+        Dim minChannel As Integer = 0
         Dim Component As Integer = 0
         Dim difference As Double = 0.0#
 
         ' Calculate Brightness
-        HexBrightness = CInt(Me.B * 255)
+        maxChannel = CInt(Me.B * 255)
         ' This is the lowest channel value, (1 - S) * B * 255. For B = 200/255 and S = 0.75 it
-        ' gives 50, with HexBrightness 200.
-        Saturation = CInt((1 - Me.S) * (Me.B / 1) * 255)
+        ' gives 50, with maxChannel 200.
+        minChannel = CInt((1 - Me.S) * (Me.B / 1) * 255)
 
         ' Scale Hue 
-        difference = (CInt(HexBrightness) - CInt(Saturation)) / 255.0#
+        difference = (maxChannel - minChannel) / 255.0#
 
         ' Determine Section Of Hue And Calculate RGB Values
         If Me.H >= 0 And Me.H <= (1.0# / 6.0#) Then
             ' From 0 < H < 60
-            Component = CInt(((Me.H - 0) * difference * 1530) + Saturation)
+            Component = CInt(((Me.H - 0) * difference * 1530) + minChannel)
             ' 1530 is 6 * 255, so each sixth of the hue circle spans the full channel difference.
             ' For H = 20/360 the component is 0.0556 * (150/255) * 1530 + 50 = 100, giving
             ' (200,100,50).
-            Return Color.FromArgb(Me.A, HexBrightness, Component, Saturation)
+            Return Color.FromArgb(Me.A, maxChannel, Component, minChannel)
 
         ElseIf Me.H <= (2.0# / 6.0#) Then
             ' From 60 < H < 120
             Component = CInt(((-(Me.H - (1.0# / 6.0#))) * difference * 1530) + _
-                HexBrightness)
-            Return Color.FromArgb(Me.A, Component, HexBrightness, Saturation)
+                maxChannel)
+            Return Color.FromArgb(Me.A, Component, maxChannel, minChannel)
 
         ElseIf Me.H <= (3.0# / 6.0#) Then
             ' From 120 < H < 180
-            Component = CInt(((Me.H - (2.0# / 6.0#)) * difference * 1530) + Saturation)
-            Return Color.FromArgb(Me.A, Saturation, HexBrightness, Component)
+            Component = CInt(((Me.H - (2.0# / 6.0#)) * difference * 1530) + minChannel)
+            Return Color.FromArgb(Me.A, minChannel, maxChannel, Component)
 
         ElseIf Me.H <= (4.0# / 6.0#) Then
             ' From 180 < H < 240
             Component = CInt(((-(Me.H - (3.0# / 6.0#))) * difference * 1530) + _
-                HexBrightness)
-            Return Color.FromArgb(Me.A, Saturation, Component, HexBrightness)
+                maxChannel)
+            Return Color.FromArgb(Me.A, minChannel, Component, maxChannel)
 
         ElseIf Me.H <= (5.0# / 6.0#) Then
             ' From 240 < H < 300
             Component = CInt(((Me.H - (4.0# / 6.0#)) * difference * 1530) + _
-                Saturation)
-            Return Color.FromArgb(Me.A, Component, Saturation, HexBrightness)
+                minChannel)
+            Return Color.FromArgb(Me.A, Component, minChannel, maxChannel)
 
         ElseIf Me.H <= 1.0# Then
             ' From 300 < H < 360
-            Component = CInt(((-(Me.H - (5.0# / 6.0#))) * difference * 1530) + HexBrightness)
-            Return Color.FromArgb(Me.A, HexBrightness, Saturation, Component)
+            Component = CInt(((-(Me.H - (5.0# / 6.0#))) * difference * 1530) + maxChannel)
+            Return Color.FromArgb(Me.A, maxChannel, minChannel, Component)
         Else
             ' This is reached only when H exceeds 1, which only the constructors allow. The result
             ' is black at the current alpha.

@@ -59,7 +59,7 @@ Public Class MultiIcon
     ''' from 6 + 16*i.
     ''' </summary>
     Private Sub InitializeIcon(ByVal buffer As Byte())
-        On Error GoTo abc
+        On Error GoTo ErrorHandler
         _Stream = New MemoryStream(buffer)
         _Stream.Seek(0, SeekOrigin.Begin)
 
@@ -82,7 +82,7 @@ Public Class MultiIcon
         End With
 
         Exit Sub
-abc:
+ErrorHandler:
         ' On Retry the failed statement runs again. On Ignore execution continues after it. Any
         ' other result leaves the sub with whatever state was filled so far.
         Select Case HandleError(Err, True, False, MsgBoxResult.Abort, "")
@@ -99,7 +99,7 @@ abc:
     End Function
 
     Private Function GetSizeArray() As List(Of Size)
-        On Error GoTo abc
+        On Error GoTo ErrorHandler
         Dim _list As New List(Of Size)
         ' Width and Height are single bytes. An entry byte of 0, which the ICO format uses for 256
         ' pixels, gives a Size of 0.
@@ -107,7 +107,7 @@ abc:
             _list.Add(New Size(Icon.Width, Icon.Height))
         Next
         Return _list
-abc:
+ErrorHandler:
         Select Case HandleError(Err, True, False, MsgBoxResult.Abort, "")
             Case MsgBoxResult.Retry : Resume
             Case MsgBoxResult.Ignore : Resume Next
@@ -115,7 +115,7 @@ abc:
     End Function
 
     Private Function BitmapToByteArray(ByVal bmp As Bitmap) As Byte()
-        On Error GoTo abc
+        On Error GoTo ErrorHandler
         ' Locking as Format32bppArgb yields 4 bytes per pixel whatever the source format. For
         ' example, 32x32 gives a stride of 128 and 4096 bytes.
         Dim bmpData As Imaging.BitmapData = bmp.LockBits(New Rectangle(New Point(0, 0), bmp.Size), ImageLockMode.ReadOnly, PixelFormat.Format32bppArgb)
@@ -124,7 +124,7 @@ abc:
         Marshal.Copy(bmpData.Scan0, buffer, 0, byteCount)
         bmp.UnlockBits(bmpData)
         Return buffer
-abc:
+ErrorHandler:
         ' Reached only on error. It skips just the failing statement, so callers test the result
         ' with IsNothing before writing it.
         Resume Next
@@ -156,7 +156,7 @@ abc:
         ' twice the pixel height.
         bih.biHeight = bmp.Height * 2
         bih.biPlanes = 1
-        bih.biBitCount = CType(Icon.BitCount, Short)
+        bih.biBitCount = Icon.BitCount
         bih.biCompression = 0       '  //BI_RGB
         bih.biSizeImage = 0         '  // Buffer size Needed 0 for BI_RGB Uncompressed
         bih.biXPelsPerMeter = 0     '  // Not Used
@@ -171,8 +171,8 @@ abc:
         Dim PixBufSize As Int32 = bmp.Width * bmp.Height
         Dim ColBufSize As Int32 = (PixBufSize * Icon.BitCount) \ 8
         Dim MaskBufSize As Int32 = PixBufSize \ 8
-        Dim line As Int32 = PixBufSize Mod 8
-        If line > 0 Then MaskBufSize += 1
+        Dim remainder As Int32 = PixBufSize Mod 8
+        If remainder > 0 Then MaskBufSize += 1
 
         ' Replaces the 0 set above. It counts colour and mask bytes, not the header.
         bih.biSizeImage = ColBufSize + MaskBufSize
@@ -266,7 +266,7 @@ abc:
     ''' BitCount.
     ''' </summary>
     Public Function GetIconBySize(ByVal objSize As Size, Optional ByVal ColorDepth As ColorDepth = ColorDepth.Depth32Bit) As Icon
-        On Error GoTo abc
+        On Error GoTo ErrorHandler
         Dim i As Integer = 0
         Dim objIconSize As Size
         Dim RetVal As Icon = Nothing
@@ -281,7 +281,7 @@ abc:
         Next
 
         Return RetVal
-abc:
+ErrorHandler:
         Select Case HandleError(Err, True, False, MsgBoxResult.Abort, "")
             Case MsgBoxResult.Retry : Resume
             Case MsgBoxResult.Ignore : Resume Next
@@ -293,7 +293,7 @@ abc:
     ''' error.
     ''' </summary>
     Public Sub SetIconBySize(ByVal objSize As Size, ByVal bmp As Bitmap, Optional ByVal ColorDepth As ColorDepth = ColorDepth.Depth32Bit)
-        On Error GoTo abc
+        On Error GoTo ErrorHandler
         Dim i As Integer = 0
         Dim objIconSize As Size
         For i = 0 To _Sizes.Count - 1
@@ -306,7 +306,7 @@ abc:
             End If
         Next
         Exit Sub
-abc:
+ErrorHandler:
         Select Case HandleError(Err, True, False, MsgBoxResult.Abort, "")
             Case MsgBoxResult.Retry : Resume
             Case MsgBoxResult.Ignore : Resume Next
@@ -314,13 +314,13 @@ abc:
     End Sub
 
     Public Sub SetIconBySize(ByVal StandardSize As enumIconSizes, ByVal bmp As Bitmap, Optional ByVal ColorDepth As ColorDepth = ColorDepth.Depth32Bit)
-        On Error GoTo abc
+        On Error GoTo ErrorHandler
         ' The enum value is used as a list index, so enum numbers and the _StandardSizes order
         ' must stay aligned.
         Dim objsize As Size = _StandardSizes(StandardSize)
         SetIconBySize(objsize, bmp, ColorDepth)
         Exit Sub
-abc:
+ErrorHandler:
         Select Case HandleError(Err, True, False, MsgBoxResult.Abort, "")
             Case MsgBoxResult.Retry : Resume
             Case MsgBoxResult.Ignore : Resume Next
@@ -328,10 +328,10 @@ abc:
     End Sub
 
     Public Function GetIconBySize(ByVal StandardSize As enumIconSizes, Optional ByVal ColorDepth As ColorDepth = ColorDepth.Depth32Bit) As Icon
-        On Error GoTo abc
+        On Error GoTo ErrorHandler
         Dim objsize As Size = _StandardSizes(StandardSize)
         Return GetIconBySize(objsize, ColorDepth)
-abc:
+ErrorHandler:
         Select Case HandleError(Err, True, False, MsgBoxResult.Abort, "")
             Case MsgBoxResult.Retry : Resume
             Case MsgBoxResult.Ignore : Resume Next
@@ -339,10 +339,10 @@ abc:
     End Function
 
     Public Function SizeExists(ByVal StandardSize As enumIconSizes, Optional ByVal ColorDepth As ColorDepth = ColorDepth.Depth32Bit) As Boolean
-        On Error GoTo abc
+        On Error GoTo ErrorHandler
         Dim objsize As Size = _StandardSizes(StandardSize)
         Return SizeExists(objsize, ColorDepth)
-abc:
+ErrorHandler:
         Select Case HandleError(Err, True, False, MsgBoxResult.Abort, "")
             Case MsgBoxResult.Retry : Resume
             Case MsgBoxResult.Ignore : Resume Next
@@ -350,7 +350,7 @@ abc:
     End Function
 
     Public Function SizeExists(ByVal objSize As Size, Optional ByVal ColorDepth As ColorDepth = ColorDepth.Depth32Bit) As Boolean
-        On Error GoTo abc
+        On Error GoTo ErrorHandler
         Dim objIconSize As Size
         Dim RetVal As Boolean = False
         For i As Integer = 0 To _Sizes.Count - 1
@@ -363,7 +363,7 @@ abc:
             End If
         Next
         Return RetVal
-abc:
+ErrorHandler:
         Select Case HandleError(Err, True, False, MsgBoxResult.Abort, "")
             Case MsgBoxResult.Retry : Resume
             Case MsgBoxResult.Ignore : Resume Next
@@ -438,11 +438,11 @@ abc:
         Public Type As Short
         Public IconCount As Short
         Public Sub New(ByVal s As MemoryStream)
-            Dim result As New BinaryReader(CType(s, Stream))
+            Dim reader As New BinaryReader(s)
 
-            Reserved = result.ReadInt16()
-            Type = result.ReadInt16()
-            IconCount = result.ReadInt16()
+            Reserved = reader.ReadInt16()
+            Type = reader.ReadInt16()
+            IconCount = reader.ReadInt16()
         End Sub
     End Class
 
@@ -458,7 +458,7 @@ abc:
 
         Public Sub New(ByVal s As MemoryStream, ByVal Index As Integer)
 
-            Dim reader As New BinaryReader(CType(s, Stream))
+            Dim reader As New BinaryReader(s)
 
             Width = reader.ReadByte()
             Height = reader.ReadByte()

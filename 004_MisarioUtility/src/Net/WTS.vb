@@ -20,10 +20,10 @@ Namespace Net
             Get
                 ' The current process id goes in as the first argument, and the session id comes
                 ' back through the second.
-                Dim MySessionID As UInteger = CType(Process.GetCurrentProcess.Id, UInteger)
-                Dim MyProcessID As UInteger = 0
-                Unmanaged.ProcessIdToSessionId(MySessionID, MyProcessID)
-                Return MyProcessID
+                Dim iProcessID As UInteger = CType(Process.GetCurrentProcess.Id, UInteger)
+                Dim iSessionID As UInteger = 0
+                Unmanaged.ProcessIdToSessionId(iProcessID, iSessionID)
+                Return iSessionID
             End Get
         End Property
 
@@ -38,13 +38,11 @@ Namespace Net
                 ' Any failure leaves this empty string, which makes IsWTS False.
                 Dim sClientName As String = ""
                 Try
-                    Dim hServer As New IntPtr(0)
+                    Dim hServer As New IntPtr(Constants.WTS_CURRENT_SERVER_HANDLE)
                     Dim phBuffer As IntPtr
                     Dim pBytesReturned As UInteger
 
-                    ' Server handle 0 and session -1 select the current server and the current
-                    ' session.
-                    Unmanaged.WTSQuerySessionInformation(hServer, -1, WTS_INFO_CLASS.WTSClientName, phBuffer, pBytesReturned)
+                    Unmanaged.WTSQuerySessionInformation(hServer, Constants.WTS_CURRENT_SESSION, WTS_INFO_CLASS.WTSClientName, phBuffer, pBytesReturned)
                     ' Pre-filled with 256 null characters so lstrcpy has room. The name is then
                     ' cut at the first null.
                     sClientName = LSet(vbNullChar, 256)

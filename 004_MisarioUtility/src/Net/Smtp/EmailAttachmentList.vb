@@ -24,11 +24,11 @@ Namespace Net.Smtp
             Return Me.AddNew1
         End Function
         Public Function AddNew() As EmailAttachment
-            Dim EmailAddress As New EmailAttachment
+            Dim attachment As New EmailAttachment
             ' Me.Add resolves to the shadowing Add, which casts back to EmailAttachment. The cast
             ' always succeeds here because the item was just created as one.
-            Me.Add(EmailAddress)
-            Return EmailAddress
+            Me.Add(attachment)
+            Return attachment
         End Function
 
         Public Shadows Function Count() As Integer Implements IEmailAttachmentList.Count
