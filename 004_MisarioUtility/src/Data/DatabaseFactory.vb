@@ -10,8 +10,7 @@ Namespace Data
         ''' </summary>
         Public Shared Function GetDatabase(ByVal type As enumDataProviderType, ByVal ConnectionString As String) As Database
             Dim provider As DataProviderBase = DataProviderFactory.GetProvider(type)
-            Dim db As New Database(provider, ConnectionString)
-            Return db
+            Return New Database(provider, ConnectionString)
         End Function
 
         ''' <summary>
@@ -19,8 +18,7 @@ Namespace Data
         ''' </summary>
         Public Shared Function GetDatabase(ByVal type As enumDataProviderType, ByVal sServerName As String, ByVal sDatabaseName As String, ByVal sUserName As String, ByVal sPassword As String) As Database
             Dim provider As DataProviderBase = DataProviderFactory.GetProvider(type)
-            Dim db As New Database(provider, sServerName, sDatabaseName, sUserName, sPassword)
-            Return db
+            Return New Database(provider, sServerName, sDatabaseName, sUserName, sPassword)
         End Function
     End Class
 

@@ -234,16 +234,14 @@ Namespace Data
 			Return o
 		End Function
 		Public Shared Shadows Function ToString(ByVal vField As Recordset.Field) As String
-			Dim s As String
 			' Casting to Object selects the untyped FixNull with the field object itself, not its
 			' Value, so the result is the field object's own ToString.
-			s = FixNull(CType(vField, Object)).ToString()
-			Return s
+			Return FixNull(CType(vField, Object)).ToString()
 		End Function
 		Public Shared Shadows Function ToString(ByVal obj As Object) As String
 			' DBNull gives "", a Guid gives its text and a String passes through. Nothing or any
 			' other type, such as a number, throws.
-			Return DirectCast(FixNull(obj, CType(GetType(System.String), System.Type)), System.String)
+			Return DirectCast(FixNull(obj, GetType(System.String)), System.String)
 		End Function
 	End Class
 End Namespace

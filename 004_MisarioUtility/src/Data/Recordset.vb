@@ -287,7 +287,7 @@ Namespace Data
                     If IsOpen Then
                         ' A dynamic EOF is also True at position -1, so an empty recordset reads
                         ' as both BOF and EOF.
-                        Return CBool(_CurrentRecord >= _Table.DefaultView.Count OrElse _CurrentRecord < 0)
+                        Return _CurrentRecord >= _Table.DefaultView.Count OrElse _CurrentRecord < 0
                     Else
                         Return True
                     End If
@@ -304,7 +304,7 @@ Namespace Data
             Get
                 If CursorType = enumCursorType.Dynamic Then
                     If IsOpen Then
-                        Return CBool(_CurrentRecord < 0)
+                        Return _CurrentRecord < 0
                     Else
                         Return True
                     End If
@@ -578,7 +578,7 @@ Namespace Data
             ' Set through the property so the previous select command is disposed.
             Me.SelectCommand = cmd
             If Not params Is Nothing AndAlso params.Length > 0 Then
-                cmd.Parameters.AddRange(CType(params, Array))
+                cmd.Parameters.AddRange(params)
             End If
             If _ActiveConnection.State <> ConnectionState.Open Then
                 _ActiveConnection.Open()

@@ -42,7 +42,7 @@ Public MustInherit Class SortableCollectionBase
 
     Default Protected ReadOnly Property Item(ByVal key As String) As Object
         Get
-            Return CType(mCol.Item(key), Object)
+            Return mCol.Item(key)
         End Get
     End Property
 
@@ -51,7 +51,7 @@ Public MustInherit Class SortableCollectionBase
     ''' </summary>
     Default Protected ReadOnly Property Item(ByVal index As Integer) As Object
         Get
-            Return CType(mCol.Item(index), Object)
+            Return mCol.Item(index)
         End Get
     End Property
 

@@ -227,7 +227,7 @@ Namespace Data
             ' Now sort the Collection 
             If SortOrder = enumSortOrder.Ascending Then
                 ' Note we iterate forward (array is in ascending order)
-                For ixSubIndex = 0 To CInt(objActual.Length() - 1)
+                For ixSubIndex = 0 To objActual.Length - 1
 
                     ' We get our key from the keys array, but it can still be used
                     ' to uniquely identify the object in the collection
@@ -236,7 +236,7 @@ Namespace Data
                 Next
             Else
                 ' Note we iterate backward (array is in ascending order)
-                For ixSubIndex = CInt(objActual.Length() - 1) To 0 Step -1
+                For ixSubIndex = objActual.Length - 1 To 0 Step -1
 
                     ' We get our key from the keys array, but it can still be used
                     ' to uniquely identify the object in the collection

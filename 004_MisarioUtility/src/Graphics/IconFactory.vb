@@ -135,7 +135,7 @@ ErrorHandler:
             Dim g As System.Drawing.Graphics = ctl.CreateGraphics
             Dim dc As IntPtr = g.GetHdc()
             Try
-                Return CType(Unmanaged.GetDeviceCaps(dc, 12), ColorDepth)
+                Return CType(Unmanaged.GetDeviceCaps(dc, Unmanaged.BITSPIXEL), ColorDepth)
             Finally
                 ' Released also when GetDeviceCaps fails: a Graphics still holding its context
                 ' cannot be finalized.
@@ -215,15 +215,15 @@ ErrorHandler:
                 'No alpha channel - Add it
                 If Not isAlpha Then
                     'Add alpha layer (Fully visible)
-                    Return New Bitmap(CType(ico.ToBitmap, Image))
+                    Return New Bitmap(ico.ToBitmap)
                 Else
                     ' The returned bitmap is a new Bitmap made from newBmp, which was built over
                     ' bmp's pixel memory.
-                    Return New Bitmap(CType(newBmp, Image))
+                    Return New Bitmap(newBmp)
                 End If
             Else
                 'Bitmap copy failed: Icon most likely hasn't got an alpha layer
-                Return New Bitmap(CType(ico.ToBitmap, Image))
+                Return New Bitmap(ico.ToBitmap)
             End If
         Else
             'Failed to get icon information

@@ -175,7 +175,7 @@ Namespace Net
                     Me._path = Me._origpath.Substring(Me._connect.Length)
                     ' Builds the path from the computer name and the first character of the root,
                     ' following UNCFMT.
-                    Me._unc = String.Format(UNCPath.UNCFMT, My.Computer.Name, DirectCast(Me._connect.Chars(0), Char), Me._path)
+                    Me._unc = String.Format(UNCPath.UNCFMT, My.Computer.Name, Me._connect.Chars(0), Me._path)
                 Else
                     If Me._error = ERROR_MORE_DATA Then ' call it with the actual pointer
                         ' The strings are read out of this buffer, so they must be copied before

@@ -76,9 +76,8 @@ Public Class SecurityHelpers
     Get
       Dim blnRetVal As Boolean = False
       Dim pHA As IntPtr = IntPtr.Zero
-      ' &H8 is TOKEN_QUERY access. Before Vista, or when the token cannot be opened, the result
-      ' stays False.
-      If ProcessHelpers.IsWindowsVista AndAlso OpenProcessToken(Process.GetCurrentProcess.Handle, &H8, pHA) Then
+      ' Before Vista, or when the token cannot be opened, the result stays False.
+      If ProcessHelpers.IsWindowsVista AndAlso OpenProcessToken(Process.GetCurrentProcess.Handle, Win32.Constants.TOKEN_QUERY, pHA) Then
         Dim tmpTE As New TOKEN_ELEVATION
         Dim intRet As Integer = 0
         'Check whether the token is elevated
@@ -98,7 +97,7 @@ Public Class SecurityHelpers
       Dim tmpElev As TOKEN_ELEVATION_TYPE = TOKEN_ELEVATION_TYPE.TokenElevationTypeDefault
       ' The result stays at TOKEN_ELEVATION_TYPE's zero value unless the token opens and the query
       ' returns the expected size.
-      If ProcessHelpers.IsWindowsVista AndAlso OpenProcessToken(Process.GetCurrentProcess.Handle, &H8, pHA) Then
+      If ProcessHelpers.IsWindowsVista AndAlso OpenProcessToken(Process.GetCurrentProcess.Handle, Win32.Constants.TOKEN_QUERY, pHA) Then
         Dim tmpTE As New TOKEN_ELEVATION
 
         Dim intRet As Integer = 0

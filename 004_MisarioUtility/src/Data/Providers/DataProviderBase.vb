@@ -42,8 +42,7 @@ Namespace Data.Providers
 		''' A Nothing input throws.
 		''' </summary>
 		Public Overridable Function sqlText(ByVal sInput As String) As String
-			sInput = "'" & sInput.Replace("'", "''") & "'"
-			Return sInput
+			Return "'" & sInput.Replace("'", "''") & "'"
 		End Function
 		''' <summary>
 		''' Orders day, month and year to match the server's DATEFORMAT so the server reads the

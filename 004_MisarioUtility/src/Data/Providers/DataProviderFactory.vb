@@ -5,8 +5,7 @@ Namespace Data.Providers
 		''' </summary>
 		Public Shared Function GetProvider(ByVal providerType As enumDataProviderType) As DataProviderBase
 			Dim p As DataProviderBase = Nothing
-			Dim sdpt As enumDataProviderType = providerType
-			Select Case sdpt
+			Select Case providerType
 				Case enumDataProviderType.SQLServer
 					p = New SQLServerProvider
 			End Select

@@ -39,8 +39,7 @@ Namespace Data.Providers
 			Return cn
 		End Function
 		Public Overrides Function CreateDataAdapter(ByVal cmd As Common.DbCommand) As Common.DataAdapter
-			Dim da As SqlDataAdapter = New SqlDataAdapter(cmd)
-			Return da
+			Return New SqlDataAdapter(cmd)
 		End Function
 		Public Overrides Sub SetCrudCommands(ByVal da As Common.DataAdapter, ByVal InsertCommand As Common.DbCommand, ByVal SelectCommand As Common.DbCommand, ByVal UpdateCommand As Common.DbCommand, ByVal DeleteCommand As Common.DbCommand)
 			CType(da, SqlDataAdapter).SelectCommand = SelectCommand
@@ -49,8 +48,7 @@ Namespace Data.Providers
 			CType(da, SqlDataAdapter).DeleteCommand = DeleteCommand
 		End Sub
 		Public Overrides Function CreateCommandBuilder(ByVal da As Common.DataAdapter) As System.Data.Common.DbCommandBuilder
-			Dim SqlCB As New SqlCommandBuilder(da)
-			Return SqlCB
+			Return New SqlCommandBuilder(da)
 		End Function
 		Public Overrides Function CreateCommand(ByVal sSQL As String) As Common.DbCommand
 			' -1, like any value of zero or less, keeps SqlCommand's default timeout.
