@@ -271,7 +271,7 @@ Partial Public Class frmMain
         Try
             ' Static here keeps one flag per form instance. The tip is shown at most once, and
             ' a call with bShowTip False does not use it up.
-            Static bSanitized As Boolean = False
+            Static bTrayTipShown As Boolean = False
             Try
                 Dim sysTrayPos As Rectangle
                 Dim formPos As Rectangle
@@ -289,10 +289,10 @@ Partial Public Class frmMain
             Me.FormBorderStyle = Windows.Forms.FormBorderStyle.FixedToolWindow
             Me.ShowInTaskbar = False
             Me.Hide()
-            If Not bSanitized Then
+            If Not bTrayTipShown Then
                 If bShowTip Then
                     ShowTrayMessage("The application has been minimized to your system tray.  Right-click the blue Misario icon for more options.", Nothing)
-                    bSanitized = True
+                    bTrayTipShown = True
                 End If
             End If
         Catch ex As Exception

@@ -7,7 +7,7 @@ Public Class ScheduledInstallerTask
     Private _Manager As UpdateManager
 
     ''' <summary>
-    ''' Runs when the schedule comes due and installs with the AfterDelay install type.
+    ''' Runs when the schedule comes due and installs with the Automatic install type.
     ''' </summary>
     Protected Overrides Sub OnExecute()
         _Manager.InstallUpdates(enumInstallType.Automatic)

@@ -60,14 +60,13 @@ Public Class ctlDownloadProgress
                 'distortion.
 
                 'Bytes per second
-                Dim dBytesPerMilliSecond As Double = ((iBytesProgress - _StartBytesProgress) / (_RunningTime / 1000))
+                Dim dBytesPerSecond As Double = ((iBytesProgress - _StartBytesProgress) / (_RunningTime / 1000))
 
-                If dBytesPerMilliSecond > 0 Then
+                If dBytesPerSecond > 0 Then
 
-                    ' Despite its name the rate is bytes per second, so this is seconds. For
-                    ' example, 500,000 bytes in 5,000 ms gives 100,000 per second, and 2,000,000
-                    ' bytes left gives 20.
-                    Dim iRemainingTime As Integer = CInt(((iBytesTotal - iBytesProgress) / dBytesPerMilliSecond))
+                    ' The rate is bytes per second, so this is seconds. For example, 500,000 bytes
+                    ' in 5,000 ms gives 100,000 per second, and 2,000,000 bytes left gives 20.
+                    Dim iRemainingTime As Integer = CInt(((iBytesTotal - iBytesProgress) / dBytesPerSecond))
 
                     If iRemainingTime > 0 Then
                         s = ctlScheduler.GetTimeString(iRemainingTime) & " estimated remaining"

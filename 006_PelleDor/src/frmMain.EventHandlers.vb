@@ -164,12 +164,12 @@ Partial Public Class frmMain
 
             If lstUpdates.Count > 0 Then
                 Dim frmReminder As New frmInstallReminder
-                Dim Owner As Form = Me
+                Dim frmOwner As Form = Me
                 ' An open diagnostics window becomes the owner so the reminder dialog stacks above
                 ' it.
-                If _Diag IsNot Nothing Then Owner = _Diag
+                If _Diag IsNot Nothing Then frmOwner = _Diag
                 frmReminder.UpdateList = lstUpdates
-                Dim dlgResult As DialogResult = frmReminder.ShowDialog(Owner)
+                Dim dlgResult As DialogResult = frmReminder.ShowDialog(frmOwner)
                 If dlgResult = Windows.Forms.DialogResult.OK Then
                     Select Case frmReminder.Response
                         Case frmInstallReminder.enumResponse.InstallNow
@@ -464,8 +464,7 @@ Partial Public Class frmMain
         Try
             Dim up As UpdateHistoryItem = CType(e.Argument, UpdateHistoryItem)
             DisablePendingUpdatesUI()
-            ' Support mode installs are tagged Manual_SupportForced; all others are
-            ' Manual_UserRequested.
+            ' Support mode installs are tagged Manual_Support; all others are Manual.
             If SupportMode Then
                 _Manager.InstallUpdate(up, enumInstallType.Manual_Support)
             Else

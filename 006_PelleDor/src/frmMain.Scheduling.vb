@@ -143,14 +143,12 @@ Partial Public Class frmMain
                             End If
                         Case enumReminderPeriod.FifteenMinutes
                             scheduleDate = timeNow.AddSeconds(-timeNow.Second)
-                            ' DEFAULT_DOWNLOAD_TIMER_SECS is used here as the 15-minute boundary,
-                            ' so changing that constant also moves these quarter-hour slots.
                             ' Exactly minute 45 matches no branch and is handled by the +15 step
                             ' below.
-                            If scheduleDate.Minute < frmMain.DEFAULT_DOWNLOAD_TIMER_SECS Then
+                            If scheduleDate.Minute < 15 Then
                                 scheduleDate = scheduleDate.AddMinutes(-scheduleDate.Minute)
                             ElseIf scheduleDate.Minute < 30 Then
-                                scheduleDate = scheduleDate.AddMinutes(-(scheduleDate.Minute - frmMain.DEFAULT_DOWNLOAD_TIMER_SECS))
+                                scheduleDate = scheduleDate.AddMinutes(-(scheduleDate.Minute - 15))
                             ElseIf scheduleDate.Minute < 45 Then
                                 scheduleDate = scheduleDate.AddMinutes(-(scheduleDate.Minute - 30))
                             ElseIf scheduleDate.Minute > 45 Then

@@ -173,7 +173,7 @@ Partial Public Class frmMain
 
             Dim kSmall As MultiIcon.enumIconSizes = 0
             Dim kBig As MultiIcon.enumIconSizes = 3
-            Dim LicenseType As Type = GetType(ctlCustomerInfo)
+            Dim ResourceType As Type = GetType(ctlCustomerInfo)
 
             DebugEvent("EnableDisableSettingsUI")
             EnableDisableSettingsUI()
@@ -183,36 +183,36 @@ Partial Public Class frmMain
             ' Load up the icons
             DebugEvent("Load Status Icons")
             ' The normal and offline tray icons both use the "Red06" frame.
-            _NormalIconSmall = GetIconFromResource("Red06", kSmall, LicenseType)
-            _NormalIconLarge = GetIconFromResource("Red06", kBig, LicenseType)
-            Me.Icon = GetIconFromResource("normal", kSmall, LicenseType)
-            _DisabledIconSmall = GetIconFromResource("disabled", kSmall, LicenseType)
-            _DisabledIconLarge = GetIconFromResource("disabled", kBig, LicenseType)
-            _NewMessageIconSmall = GetIconFromResource("newmessage", kSmall, LicenseType)
-            _NewMessageIconLarge = GetIconFromResource("newmessage", kBig, LicenseType)
-            _OfflineIconSmall = GetIconFromResource("Red06", kSmall, LicenseType)
-            _OfflineIconLarge = GetIconFromResource("Red06", kBig, LicenseType)
+            _NormalIconSmall = GetIconFromResource("Red06", kSmall, ResourceType)
+            _NormalIconLarge = GetIconFromResource("Red06", kBig, ResourceType)
+            Me.Icon = GetIconFromResource("normal", kSmall, ResourceType)
+            _DisabledIconSmall = GetIconFromResource("disabled", kSmall, ResourceType)
+            _DisabledIconLarge = GetIconFromResource("disabled", kBig, ResourceType)
+            _NewMessageIconSmall = GetIconFromResource("newmessage", kSmall, ResourceType)
+            _NewMessageIconLarge = GetIconFromResource("newmessage", kBig, ResourceType)
+            _OfflineIconSmall = GetIconFromResource("Red06", kSmall, ResourceType)
+            _OfflineIconLarge = GetIconFromResource("Red06", kBig, ResourceType)
             ' The small green and red first frames use the "01b" variants. The large lists use
             ' "01".
-            Me._GreenIconsSmall.Add(GetIconFromResource("Green01b", kSmall, LicenseType))
-            Me._GreenIconsSmall.Add(GetIconFromResource("Green06", kSmall, LicenseType))
-            Me._GreenIconsLarge.Add(GetIconFromResource("Green01", kBig, LicenseType))
-            Me._GreenIconsLarge.Add(GetIconFromResource("Green06", kBig, LicenseType))
-            Me._RedIconsSmall.Add(GetIconFromResource("Red01b", kSmall, LicenseType))
-            Me._RedIconsSmall.Add(GetIconFromResource("Red06", kSmall, LicenseType))
-            Me._RedIconsLarge.Add(GetIconFromResource("Red01", kBig, LicenseType))
-            Me._RedIconsLarge.Add(GetIconFromResource("Red06", kBig, LicenseType))
+            Me._GreenIconsSmall.Add(GetIconFromResource("Green01b", kSmall, ResourceType))
+            Me._GreenIconsSmall.Add(GetIconFromResource("Green06", kSmall, ResourceType))
+            Me._GreenIconsLarge.Add(GetIconFromResource("Green01", kBig, ResourceType))
+            Me._GreenIconsLarge.Add(GetIconFromResource("Green06", kBig, ResourceType))
+            Me._RedIconsSmall.Add(GetIconFromResource("Red01b", kSmall, ResourceType))
+            Me._RedIconsSmall.Add(GetIconFromResource("Red06", kSmall, ResourceType))
+            Me._RedIconsLarge.Add(GetIconFromResource("Red01", kBig, ResourceType))
+            Me._RedIconsLarge.Add(GetIconFromResource("Red06", kBig, ResourceType))
 
             ' Names are built as "Yellow01" through "Yellow06". The fixed "0" prefix only
             ' holds for single digits; a tenth frame would look up "Yellow010".
             For i As Integer = 1 To 6
-                Me._YellowIconsSmall.Add(GetIconFromResource("Yellow0" & i.ToString(), kSmall, LicenseType))
-                Me._YellowIconsLarge.Add(GetIconFromResource("Yellow0" & i.ToString(), kBig, LicenseType))
+                Me._YellowIconsSmall.Add(GetIconFromResource("Yellow0" & i.ToString(), kSmall, ResourceType))
+                Me._YellowIconsLarge.Add(GetIconFromResource("Yellow0" & i.ToString(), kBig, ResourceType))
             Next
 
             For i As Integer = 1 To 6
-                Me._BlueIconsSmall.Add(GetIconFromResource("Blue0" & i.ToString(), kSmall, LicenseType))
-                Me._BlueIconsLarge.Add(GetIconFromResource("Blue0" & i.ToString(), kBig, LicenseType))
+                Me._BlueIconsSmall.Add(GetIconFromResource("Blue0" & i.ToString(), kSmall, ResourceType))
+                Me._BlueIconsLarge.Add(GetIconFromResource("Blue0" & i.ToString(), kBig, ResourceType))
             Next
 
             DebugEvent("LoadLogoImage")
@@ -290,15 +290,15 @@ Partial Public Class frmMain
                 ' at 16x16 and 32-bit.
                 _MenuImageList.ImageSize = New Size(16, 16)
 
-                _MenuImageList.Images.Add(GetIconFromResource("settings", kSmall, LicenseType))
-                _MenuImageList.Images.Add(GetIconFromResource("update", kSmall, LicenseType))
+                _MenuImageList.Images.Add(GetIconFromResource("settings", kSmall, ResourceType))
+                _MenuImageList.Images.Add(GetIconFromResource("update", kSmall, ResourceType))
 
-                _MenuImageList.Images.Add(GetIconFromResource("message", kSmall, LicenseType))
-                _MenuImageList.Images.Add(GetIconFromResource("enrollment", kSmall, LicenseType))
-                _MenuImageList.Images.Add(GetIconFromResource("normal", kSmall, LicenseType))
-                _MenuImageList.Images.Add(GetIconFromResource("option", kSmall, LicenseType))
-                _MenuImageList.Images.Add(GetIconFromResource("delete", kSmall, LicenseType))
-                _MenuImageList.Images.Add(GetIconFromResource("stopwatch", kSmall, LicenseType))
+                _MenuImageList.Images.Add(GetIconFromResource("message", kSmall, ResourceType))
+                _MenuImageList.Images.Add(GetIconFromResource("enrollment", kSmall, ResourceType))
+                _MenuImageList.Images.Add(GetIconFromResource("normal", kSmall, ResourceType))
+                _MenuImageList.Images.Add(GetIconFromResource("option", kSmall, ResourceType))
+                _MenuImageList.Images.Add(GetIconFromResource("delete", kSmall, ResourceType))
+                _MenuImageList.Images.Add(GetIconFromResource("stopwatch", kSmall, ResourceType))
 
                 tpSettings.ImageIndex = 0
                 tpUpdates.ImageIndex = 1
