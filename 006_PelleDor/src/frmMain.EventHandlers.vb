@@ -151,8 +151,7 @@ Partial Public Class frmMain
             If (Not Me.IsHandleCreated) Then CreateHandle()
             If Me.InvokeRequired Then
                 Dim d As New HandleInstallReminderDelegate(AddressOf HandleInstallReminder)
-                Dim o As Object = Me.Invoke(d)
-                Return CType(o, Boolean)
+                Return CType(Me.Invoke(d), Boolean)
             End If
 
             'handle any updates awaiting manual install

@@ -105,7 +105,7 @@ Partial Public Class frmMain
                 Else
                     If Not _DownloadProgress Is Nothing Then
                         _DownloadProgress.Visible = False
-                        _DownloadTimer.Interval = 15000 'Set normal polling (once every 15 seconds)
+                        _DownloadTimer.Interval = DEFAULT_DOWNLOAD_TIMER_SECS * 1000 'Set normal polling (once every 15 seconds)
                     End If
                 End If
             End If
@@ -552,15 +552,15 @@ Partial Public Class frmMain
             ' unread high-priority. The image list order must match.
             If Not msg.IsRead Then
                 If msg.HighPriority Then
-                    lvi.ImageIndex = 3
+                    lvi.ImageIndex = enumMessageImages.ClosedHigh
                 Else
-                    lvi.ImageIndex = 1
+                    lvi.ImageIndex = enumMessageImages.ClosedNormal
                 End If
             Else
                 If msg.HighPriority Then
-                    lvi.ImageIndex = 2
+                    lvi.ImageIndex = enumMessageImages.OpenHigh
                 Else
-                    lvi.ImageIndex = 0
+                    lvi.ImageIndex = enumMessageImages.OpenNormal
                 End If
             End If
         Catch ex As Exception

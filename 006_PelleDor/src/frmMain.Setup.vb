@@ -171,8 +171,8 @@ Partial Public Class frmMain
 
             DebugEvent("New Misario.Updates.INISettings")
 
-            Dim kSmall As MultiIcon.enumIconSizes = 0
-            Dim kBig As MultiIcon.enumIconSizes = 3
+            Dim kSmall As MultiIcon.enumIconSizes = MultiIcon.enumIconSizes.Small
+            Dim kBig As MultiIcon.enumIconSizes = MultiIcon.enumIconSizes.ExtraLarge
             Dim ResourceType As Type = GetType(ctlCustomerInfo)
 
             DebugEvent("EnableDisableSettingsUI")
@@ -300,23 +300,23 @@ Partial Public Class frmMain
                 _MenuImageList.Images.Add(GetIconFromResource("delete", kSmall, ResourceType))
                 _MenuImageList.Images.Add(GetIconFromResource("stopwatch", kSmall, ResourceType))
 
-                tpSettings.ImageIndex = 0
-                tpUpdates.ImageIndex = 1
-                tpRegistration.ImageIndex = 3
-                tpAbout.ImageIndex = 4
+                tpSettings.ImageIndex = enumMenuImages.Settings
+                tpUpdates.ImageIndex = enumMenuImages.Update
+                tpRegistration.ImageIndex = enumMenuImages.Enrollment
+                tpAbout.ImageIndex = enumMenuImages.About
                 ctxTrayIcon.ImageList = _MenuImageList
 
-                mnuSettings.ImageIndex = 0
-                mnuUpdates.ImageIndex = 1
-                mnuAbout.ImageIndex = 4
-                mnuDiagnostics.ImageIndex = 5
-                mnuExit.ImageIndex = 6
-                mnuExitAndRestart.ImageIndex = 6
+                mnuSettings.ImageIndex = enumMenuImages.Settings
+                mnuUpdates.ImageIndex = enumMenuImages.Update
+                mnuAbout.ImageIndex = enumMenuImages.About
+                mnuDiagnostics.ImageIndex = enumMenuImages.Diagnostics
+                mnuExit.ImageIndex = enumMenuImages.ExitProgram
+                mnuExitAndRestart.ImageIndex = enumMenuImages.ExitProgram
                 btnSupportTest.ImageList = _MenuImageList
-                btnSupportTest.ImageIndex = 5
+                btnSupportTest.ImageIndex = enumMenuImages.Diagnostics
                 btnSupportTest.ImageAlign = ContentAlignment.MiddleLeft
                 btnDScore.ImageList = _MenuImageList
-                btnDScore.ImageIndex = 7
+                btnDScore.ImageIndex = enumMenuImages.DScore
                 btnDScore.ImageAlign = ContentAlignment.MiddleLeft
 
                 ' This is the only place loading is cleared. An exception anywhere above
@@ -435,7 +435,7 @@ Partial Public Class frmMain
 
             ElseIf HashesMatch(Potential, "jaUh632sb6i2iunc14fAbnhBlk0=") Then
 
-                Me._Ellipsoid = New WaterEffect(CType(Me.tpAbout, Control))
+                Me._Ellipsoid = New WaterEffect(Me.tpAbout)
                 Dim LocationInTabPage As Point = Me.tpAbout.PointToClient(Me.PointToScreen(Control.MousePosition))
                 Me._Ellipsoid.Start()
                 DirectCast(Me._Ellipsoid, WaterEffect).PutDrop( _
@@ -460,7 +460,7 @@ Partial Public Class frmMain
 
             ElseIf HashesMatch(Potential, "qE2eS8LgLlZ1NluEWuHmU2KQetE=") Then
 
-                Me._Ellipsoid = New ControlAnimator(Of ControlProjectileMover)(CType(Me.tpAbout, Control))
+                Me._Ellipsoid = New ControlAnimator(Of ControlProjectileMover)(Me.tpAbout)
                 Me._Ellipsoid.Start()
                 Me._TaskBarNotificationQueue.Enqueue(New TaskBarNotification("Ode to superballs."))
 
@@ -503,7 +503,7 @@ Partial Public Class frmMain
                     XVelocity -= 4
                 Next
 
-                Me._Ellipsoid = New ControlAnimator(Of Misario.Windows.Controls.Animation.ControlProjectileMover)(CType(Me.tpAbout, Control), AllMovers)
+                Me._Ellipsoid = New ControlAnimator(Of Misario.Windows.Controls.Animation.ControlProjectileMover)(Me.tpAbout, AllMovers)
 
                 Me._Ellipsoid.FramesPerSecond = 50
 
@@ -518,16 +518,16 @@ Partial Public Class frmMain
 
                     Case 0
 
-                        Me._Ellipsoid = New ControlAnimator(Of Misario.Windows.Controls.Animation.ControlScramblerMover)(CType(Me.tpAbout, Control))
+                        Me._Ellipsoid = New ControlAnimator(Of Misario.Windows.Controls.Animation.ControlScramblerMover)(Me.tpAbout)
 
                     Case 1
 
-                        Me._Ellipsoid = New ControlAnimator(Of Misario.Windows.Controls.Animation.ControlRippleMover)(CType(Me.tpAbout, Control))
+                        Me._Ellipsoid = New ControlAnimator(Of Misario.Windows.Controls.Animation.ControlRippleMover)(Me.tpAbout)
 
 
                     Case 2
 
-                        Me._Ellipsoid = New ControlAnimator(Of Misario.Windows.Controls.Animation.ControlDropMover)(CType(Me.tpAbout, Control))
+                        Me._Ellipsoid = New ControlAnimator(Of Misario.Windows.Controls.Animation.ControlDropMover)(Me.tpAbout)
 
 
                 End Select

@@ -59,7 +59,7 @@ Partial Public Class frmMain
     ''' System.Timers.Timer raises Elapsed on a thread-pool thread unless SynchronizingObject is
     ''' set. Any handler that touches controls or the tray icon must marshal back with Invoke.
     ''' </summary>
-    Private WithEvents _DownloadTimer As New Timers.Timer(15000)
+    Private WithEvents _DownloadTimer As New Timers.Timer(DEFAULT_DOWNLOAD_TIMER_SECS * 1000)
     ''' <summary>
     ''' DoWork runs on a background thread. RunWorkerCompleted is raised on the starting thread
     ''' when that thread has a synchronization context, such as the UI thread. Calling

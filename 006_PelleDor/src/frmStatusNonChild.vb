@@ -68,7 +68,6 @@ Partial Public Class frmStatusNonChild
             If bSetWait Then
 
                 If bChangePointer Then
-                    Dim tmpPointer As System.Windows.Forms.Cursor = System.Windows.Forms.Cursor.Current
                     System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
                 End If
 
