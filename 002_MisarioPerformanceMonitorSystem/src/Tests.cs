@@ -22,10 +22,10 @@ namespace Misario.PerformanceMonitor.System
 	{
 		
 		Database _dbTest;
-		double _TotTime1;
-		double _TotTime2;
-		StopWatch _swTest; 
-		StopWatch _swTest2; 
+		double _TotalConnectionOpenMs;
+		double _TotalRecordsetOpenMs;
+		StopWatch _swConnectionOpen; 
+		StopWatch _swRecordsetOpen; 
 
 		/// <summary>
 		/// Fires when the database starts opening a recordset. Stopping before starting means a
@@ -36,13 +36,13 @@ namespace Misario.PerformanceMonitor.System
             EventArgs e)
 		{
 			
-			_swTest2.Stop();
-			_swTest2.Start();
+			_swRecordsetOpen.Stop();
+			_swRecordsetOpen.Start();
 		}
 
 		/// <summary>
-		/// Adds the time of one recordset open to _TotTime2. The watch is replaced by a new
-		/// instance so the next open is timed from a fresh watch rather than added onto this one.
+		/// Adds the time of one recordset open to _TotalRecordsetOpenMs. The watch is replaced by a
+		/// new instance so the next open is timed from a fresh watch rather than added onto this one.
 		/// </summary>
 		public void OpenRecordsetCompleted(
             Object sender,
@@ -51,29 +51,30 @@ namespace Misario.PerformanceMonitor.System
 			
 			double Tot = 0;
 			
-			_swTest2.Stop();
-			Tot = _swTest2.get_ElapsedTime(StopWatch.enumElapsedTimePeriod.Milliseconds);
+			_swRecordsetOpen.Stop();
+			Tot = _swRecordsetOpen.get_ElapsedTime(StopWatch.enumElapsedTimePeriod.Milliseconds);
 
-			_swTest2 = null;
-			_swTest2 = new StopWatch();
-			_TotTime2 = _TotTime2 + Tot;
+			_swRecordsetOpen = null;
+			_swRecordsetOpen = new StopWatch();
+			_TotalRecordsetOpenMs = _TotalRecordsetOpenMs + Tot;
 			
 		}
 		/// <summary>
-		/// Same pattern as OpenRecordsetStarted, but for connection opening, feeding _TotTime1.
+		/// Same pattern as OpenRecordsetStarted, but for connection opening, feeding
+		/// _TotalConnectionOpenMs.
 		/// </summary>
 		public void OpenConnectionStarted(
             Object sender,
             EventArgs e)
 		{
 			
-			_swTest.Stop();
-			_swTest.Start();
+			_swConnectionOpen.Stop();
+			_swConnectionOpen.Start();
 		}
 
 		/// <summary>
-		/// Adds the time of one connection open to _TotTime1 and swaps in a fresh watch for the
-		/// next open.
+		/// Adds the time of one connection open to _TotalConnectionOpenMs and swaps in a fresh watch
+		/// for the next open.
 		/// </summary>
 		public void OpenConnectionCompleted(
             Object sender,
@@ -82,11 +83,11 @@ namespace Misario.PerformanceMonitor.System
 			
 			double Tot = 0;
 			
-			_swTest.Stop();
-			Tot = _swTest.get_ElapsedTime(StopWatch.enumElapsedTimePeriod.Milliseconds);
-			_swTest = null;			
-			_swTest = new Utility.StopWatch();
-			_TotTime1 = _TotTime1 + Tot;
+			_swConnectionOpen.Stop();
+			Tot = _swConnectionOpen.get_ElapsedTime(StopWatch.enumElapsedTimePeriod.Milliseconds);
+			_swConnectionOpen = null;			
+			_swConnectionOpen = new Utility.StopWatch();
+			_TotalConnectionOpenMs = _TotalConnectionOpenMs + Tot;
 			
 		}
 
@@ -236,8 +237,8 @@ namespace Misario.PerformanceMonitor.System
 
 				// The total and watch are reset before the handlers are attached, so earlier runs
 				// do not leak into this result.
-				_TotTime2 = 0;
-				_swTest2 = new Utility.StopWatch();
+				_TotalRecordsetOpenMs = 0;
+				_swRecordsetOpen = new Utility.StopWatch();
 
 				//Set up the connection string
 				if(iTimesToTest < 1)
@@ -282,7 +283,7 @@ namespace Misario.PerformanceMonitor.System
 				_dbTest = null;
 
 				// iTimesToTest was raised to at least 1, so this never divides by zero.
-				return _TotTime2 / iTimesToTest;
+				return _TotalRecordsetOpenMs / iTimesToTest;
 			}
 			catch(Exception ex)
 			{
@@ -351,8 +352,8 @@ namespace Misario.PerformanceMonitor.System
 				string sSql = "SELECT * FROM TestTable";
 		
 
-				_TotTime1 = 0;
-				_swTest = new StopWatch();
+				_TotalConnectionOpenMs = 0;
+				_swConnectionOpen = new StopWatch();
 
 				//Set up the connection string
 				if(iTimesToTest < 1)
@@ -385,7 +386,7 @@ namespace Misario.PerformanceMonitor.System
 				_dbTest = null;
 
 
-				return _TotTime1;
+				return _TotalConnectionOpenMs;
 			}
 			catch(Exception ex)
 			{
