@@ -16,7 +16,7 @@ namespace SqlServerStandIn
 {
 	class Engine
 	{
-		static readonly Dictionary<string, Engine> Open_ = new Dictionary<string, Engine>(StringComparer.OrdinalIgnoreCase);
+		static readonly Dictionary<string, Engine> Opened = new Dictionary<string, Engine>(StringComparer.OrdinalIgnoreCase);
 		readonly SqliteConnection _cn;
 		readonly string _path;
 		Dictionary<string, object> _args;
@@ -34,11 +34,11 @@ namespace SqlServerStandIn
 		{
 			if (name.Any(c => !char.IsLetterOrDigit(c) && c != '_' && c != '-'))
 				throw new ArgumentException("Invalid database name.");
-			lock (Open_)
+			lock (Opened)
 			{
 				Engine e;
-				if (!Open_.TryGetValue(name, out e))
-					Open_[name] = e = new Engine(Path.Combine(Program.DataDir, name + ".db"));
+				if (!Opened.TryGetValue(name, out e))
+					Opened[name] = e = new Engine(Path.Combine(Program.DataDir, name + ".db"));
 				return e;
 			}
 		}
