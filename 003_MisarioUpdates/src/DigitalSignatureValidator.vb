@@ -304,7 +304,7 @@ CreateAndSaveValidator:
             writer.WriteAttributeString("LastValidationResult", CType(_LastValidationResult, Integer).ToString)
             writer.WriteAttributeString("FailureReason", CType(_FailureReason, Integer).ToString)
             writer.WriteAttributeString("FailureReasonDescription", _FailureReason.ToString)
-            writer.WriteAttributeString("ElapsedSeconds", _ElapsedSeconds.ToString)
+            writer.WriteAttributeString("ElapsedSeconds", _ElapsedSeconds.ToString(System.Globalization.CultureInfo.InvariantCulture))
             writer.WriteAttributeString("LastValidationComputer", _LastValidationComputer)
             writer.WriteAttributeString("UpdateFilePath", _UpdateFilePath)
 
