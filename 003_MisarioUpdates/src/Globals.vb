@@ -225,17 +225,17 @@ Public Class Globals
             If filePath.ToUpper.StartsWith("%WORKING%") Then
 
                 sBasePath = IniSettings.WorkingPath
-                filePath = filePath.Replace("%WORKING%", "")
+                filePath = filePath.Substring("%WORKING%".Length).TrimStart("\"c, "/"c)
 
             ElseIf filePath.ToUpper.StartsWith("%SYS32%") Then
 
                 sBasePath = Environment.SystemDirectory
-                filePath = filePath.Replace("%SYS32%", "")
+                filePath = filePath.Substring("%SYS32%".Length).TrimStart("\"c, "/"c)
 
             ElseIf filePath.ToUpper.StartsWith("%DESKTOP%") Then
 
                 sBasePath = Environment.GetFolderPath(Environment.SpecialFolder.Desktop)
-                filePath = filePath.Replace("%DESKTOP%", "")
+                filePath = filePath.Substring("%DESKTOP%".Length).TrimStart("\"c, "/"c)
 
             End If
 
@@ -270,9 +270,12 @@ Public Class Globals
                     ' Create truncates any existing file. FileShare.Read still lets other
                     ' readers open it.
                     Dim fsNewFile As New FileStream(sFilePath, FileMode.Create, FileAccess.Write, FileShare.Read)
-                    doc.Save(fsNewFile)
-                    fsNewFile.Flush()
-                    fsNewFile.Dispose()
+                    Try
+                        doc.Save(fsNewFile)
+                        fsNewFile.Flush()
+                    Finally
+                        fsNewFile.Dispose()
+                    End Try
                     fsNewFile = Nothing
                     doc = Nothing
                 End SyncLock
