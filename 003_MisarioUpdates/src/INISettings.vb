@@ -89,6 +89,7 @@ Public Class INISettings
 	Private _DolDBServer As String = ""
 
 	Private WithEvents _Watcher As FileSystemWatcher
+	Private ReadOnly _LoadLock As New Object
 
 #End Region
 
@@ -705,7 +706,9 @@ Public Class INISettings
 	''' </summary>
 	Private Sub _Watcher_Changed(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs) Handles _Watcher.Changed
 		If e.Name.ToUpper = Path.GetFileName(INIHelpers.PrimaryIniFilePath("")).ToUpper Then
-			Load()
+			SyncLock _LoadLock
+				Load()
+			End SyncLock
 		End If
 	End Sub
 
