@@ -28,6 +28,7 @@ Public Class PasteFiringTextBox
 
             End Select
         Catch ex As Exception
+            Misario.Utility.Exceptions.ExceptionHandler.HandleException(ex)
         End Try
 
         If Not bHandle Then MyBase.WndProc(m)
