@@ -150,6 +150,7 @@ Public Class WebSvcCall
             End If
         Catch ex As Exception
             Call ExceptionHandler.HandleException(ex)
+            Call Delete()
         End Try
         Return bResult
     End Function
@@ -175,7 +176,7 @@ Public Class WebSvcCall
         Return Nothing
     End Function
     ''' <summary>
-    ''' Reads the layout that WriteXml writes. Exceptions are handled here and not rethrown, so
+    ''' Reads the layout that WriteXml writes. Exceptions are handled here and then rethrown;
     ''' fields read before a failure keep their new values.
     ''' </summary>
     Protected Sub ReadXml(ByVal reader As XmlReader) Implements IXmlSerializable.ReadXml
@@ -225,6 +226,7 @@ Public Class WebSvcCall
             _Params = oParams.ToArray
         Catch ex As Exception
             Call ExceptionHandler.HandleException(ex)
+            Throw
         End Try
     End Sub
     ''' <summary>
@@ -253,6 +255,7 @@ Public Class WebSvcCall
             writer.WriteEndElement()
         Catch ex As Exception
             Call ExceptionHandler.HandleException(ex)
+            Throw
         End Try
     End Sub
 
