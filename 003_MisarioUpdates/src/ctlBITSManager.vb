@@ -48,58 +48,59 @@ Public Class ctlBITSManager
                     _IsLoading = True
 
                     ' The timer is stopped while loading so that no further Elapsed call arrives
-                    ' mid-refresh; it restarts only when the load gets through without an
-                    ' exception.
+                    ' mid-refresh; it restarts when the list update ends, also after an exception.
                     _TimerRefresh.Stop()
 
-                    Dim joblist = _Manager.DownloadManager.GetListofJobs(JobType.Download)
-                    Dim colJobsFound As New List(Of Guid)
-                    Dim colJobsToBeRemoved As New List(Of ListViewItem)
-
                     lvJobs.BeginUpdate()
-                    ' The file list is cleared and its pane collapsed before jobs are re-added;
-                    ' re-selecting a job in RefreshJobInList raises SelectedIndexChanged, which
-                    ' reloads the files and shows the pane again.
-                    lvFiles.Items.Clear()
+                    Try
+                        Dim joblist = _Manager.DownloadManager.GetListofJobs(JobType.Download)
+                        Dim colJobsFound As New List(Of Guid)
+                        Dim colJobsToBeRemoved As New List(Of ListViewItem)
 
-                    splitconMain.Panel2Collapsed = True
+                        ' The file list is cleared and its pane collapsed before jobs are re-added;
+                        ' re-selecting a job in RefreshJobInList raises SelectedIndexChanged, which
+                        ' reloads the files and shows the pane again.
+                        lvFiles.Items.Clear()
 
-                    'first, let's try to update the status of all of the jobs
-                    'if the job does not exist in the listview, then we will add it.
-                    'any item not found in the job list will be removed from the listview
+                        splitconMain.Panel2Collapsed = True
 
-                    For Each job As IJob In joblist
-                        ' Only jobs accepted by IsDusBitsJob are shown; any other job in the queue
-                        ' is left off the list.
-                        If _Manager.IsDusBitsJob(job) Then
-                            Dim lvItem = RefreshJobInList(job)
-                            If lvItem Is Nothing Then
-                                'did not exist, add to the list
-                                AddJobToList(job)
+                        'first, let's try to update the status of all of the jobs
+                        'if the job does not exist in the listview, then we will add it.
+                        'any item not found in the job list will be removed from the listview
+
+                        For Each job As IJob In joblist
+                            ' Only jobs accepted by IsDusBitsJob are shown; any other job in the queue
+                            ' is left off the list.
+                            If _Manager.IsDusBitsJob(job) Then
+                                Dim lvItem = RefreshJobInList(job)
+                                If lvItem Is Nothing Then
+                                    'did not exist, add to the list
+                                    AddJobToList(job)
+                                End If
+                                colJobsFound.Add(job.ID)
                             End If
-                            colJobsFound.Add(job.ID)
-                        End If
-                    Next
+                        Next
 
-                    For Each lvItem As ListViewItem In lvJobs.Items
-                        ' Every item's Tag holds the job ID set in AddJobToList.
-                        Dim jobTag As Guid = lvItem.Tag
-                        If Not colJobsFound.Contains(jobTag) Then
-                            'this must have been completed; let's flag it for removal
-                            colJobsToBeRemoved.Add(lvItem)
-                        End If
-                    Next
+                        For Each lvItem As ListViewItem In lvJobs.Items
+                            ' Every item's Tag holds the job ID set in AddJobToList.
+                            Dim jobTag As Guid = lvItem.Tag
+                            If Not colJobsFound.Contains(jobTag) Then
+                                'this must have been completed; let's flag it for removal
+                                colJobsToBeRemoved.Add(lvItem)
+                            End If
+                        Next
 
-                    ' Removal happens in a second pass because removing items while enumerating
-                    ' lvJobs.Items would break the For Each.
-                    For Each lvItem As ListViewItem In colJobsToBeRemoved
-                        lvJobs.Items.Remove(lvItem)
-                    Next
-                    FormsHelpers.AutosizeListViewColumns(lvJobs)
+                        ' Removal happens in a second pass because removing items while enumerating
+                        ' lvJobs.Items would break the For Each.
+                        For Each lvItem As ListViewItem In colJobsToBeRemoved
+                            lvJobs.Items.Remove(lvItem)
+                        Next
+                        FormsHelpers.AutosizeListViewColumns(lvJobs)
 
-                    lvJobs.EndUpdate()
-
-                    _TimerRefresh.Start()
+                    Finally
+                        lvJobs.EndUpdate()
+                        _TimerRefresh.Start()
+                    End Try
                 End If
 
             Catch ex As Exception
@@ -161,7 +162,11 @@ Public Class ctlBITSManager
             End If
             lvItem.SubItems.Add(job.Description)
             lvItem.Tag = job.ID
-            lvJobs.Items.Add(lvItem)
+            If index >= 0 AndAlso index <= lvJobs.Items.Count Then
+                lvJobs.Items.Insert(index, lvItem)
+            Else
+                lvJobs.Items.Add(lvItem)
+            End If
             Return lvItem
         Catch ex As Exception
             ExceptionHandler.HandleException(ex)
@@ -383,16 +388,17 @@ Public Class ctlBITSManager
                 If Not lvItem.Tag Is Nothing AndAlso TypeOf (lvItem.Tag) Is String Then
                     Dim strUrl As String = lvItem.Tag
                     If Len(strUrl) > 0 Then
-                        Dim p As New Process
-                        ' Started through the shell with the open verb, so the handler registered
-                        ' for the URL opens it; a failure to launch is ignored.
-                        p.StartInfo.FileName = strUrl
-                        p.StartInfo.Verb = "open"
-                        Try
-                            p.Start()
-                        Catch
-                            'ignore errors here
-                        End Try
+                        Using p As New Process
+                            ' Started through the shell with the open verb, so the handler registered
+                            ' for the URL opens it; a failure to launch is ignored.
+                            p.StartInfo.FileName = strUrl
+                            p.StartInfo.Verb = "open"
+                            Try
+                                p.Start()
+                            Catch
+                                'ignore errors here
+                            End Try
+                        End Using
                     End If
                 End If
 
