@@ -13,6 +13,9 @@ Public Class ctlCacheViewer
     Private Delegate Sub UpdateCacheItemInListDelegate(ByVal itemID As enumCacheTable)
     Public Delegate Sub LoadControlDelegate()
 
+    Private ReadOnly loadLock As New Object
+    Private loadPending As Boolean
+
     Private Sub SetupControl()
         If Not Globals.DataCache Is Nothing Then
             AddHandler Globals.DataCache.ItemRefreshed, AddressOf DataCache_ItemRefreshed
@@ -26,8 +29,13 @@ Public Class ctlCacheViewer
     Public Sub LoadControl()
         Try
             ' InvokeRequired reports False while no handle exists, and BeginInvoke needs one, so
-            ' the handle is created first to make the thread check below reliable.
-            If Not IsHandleCreated Then CreateHandle()
+            ' without a handle the load is deferred until the handle is created on the UI thread.
+            SyncLock loadLock
+                If Not IsHandleCreated Then
+                    loadPending = True
+                    Exit Sub
+                End If
+            End SyncLock
 
             If lvCacheItems.InvokeRequired Then
                 Dim a As New LoadControlDelegate(AddressOf LoadControl)
@@ -217,6 +225,16 @@ Public Class ctlCacheViewer
         If lvCacheItems.SelectedItems.Count <> 1 Then
             e.Cancel = True
         End If
+    End Sub
+
+    Protected Overrides Sub OnHandleCreated(ByVal e As System.EventArgs)
+        MyBase.OnHandleCreated(e)
+        Dim runLoad As Boolean
+        SyncLock loadLock
+            runLoad = loadPending
+            loadPending = False
+        End SyncLock
+        If runLoad Then LoadControl()
     End Sub
 
     Public Sub New()
