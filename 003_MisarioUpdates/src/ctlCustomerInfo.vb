@@ -36,7 +36,7 @@ Public Class ctlCustomerInfo
                 For Each ctl As System.Windows.Forms.Control In Me.Controls
                     If TypeOf ctl Is System.Windows.Forms.TextBox Then
                         DirectCast(ctl, System.Windows.Forms.TextBox).ReadOnly = _ReadOnly
-                        ctl.BackColor = System.Drawing.SystemColors.Control
+                        ctl.BackColor = If(_ReadOnly, System.Drawing.SystemColors.Control, System.Drawing.SystemColors.Window)
                     End If
                 Next
             End If
@@ -91,7 +91,7 @@ Public Class ctlCustomerInfo
                 Return Me.Invoke(d)
             Else
                 ' Blocks re-entry from CustomerInfoChanged while the labels are being filled. If
-                ' anything below throws, the flag stays True.
+                ' anything below throws, the handler below clears the flag.
                 _IsLoading = True
                 ' Manager must be set before loading. Otherwise the exception goes to the handler
                 ' below.
@@ -143,6 +143,7 @@ Public Class ctlCustomerInfo
             End If
 
         Catch ex As Exception
+            _IsLoading = False
             ExceptionHandler.HandleException(ex)
         End Try
 
@@ -151,8 +152,8 @@ Public Class ctlCustomerInfo
     Private Sub PopulateCustCodeFields(ByVal CustomerCode As String)
         Try
             Dim codeParts() As String = Split(CustomerCode, "-")
-            ' Only an ID that splits into exactly eight parts is shown. Otherwise only the first
-            ' box is cleared and boxes 2 to 8 keep their previous text.
+            ' Only an ID that splits into exactly eight parts is shown. Otherwise all eight
+            ' boxes are cleared.
             If codeParts.Length = 8 Then
                 Dim i As Integer = 0
                 Dim lbl As Label = Nothing
@@ -175,7 +176,7 @@ Public Class ctlCustomerInfo
                     i += 1
                 End While
             Else
-                Me.lblCustomerNumber1.Text = ""
+                PopulateCustCodeFields("-------")
             End If
 
         Catch ex As Exception
