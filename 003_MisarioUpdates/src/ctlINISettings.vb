@@ -34,37 +34,40 @@ Public Class ctlINISettings
       _IsLoading = True
 
       lvSettings.BeginUpdate()
-      lvSettings.Items.Clear()
+      Try
+        lvSettings.Items.Clear()
 
-      'get a handle of the INISettings
-      settingsType = GetType(INISettings)
+        'get a handle of the INISettings
+        settingsType = GetType(INISettings)
 
-      'pull their properties
-      props = settingsType.GetProperties(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.GetProperty)
+        'pull their properties
+        props = settingsType.GetProperties(BindingFlags.Instance Or BindingFlags.Public Or BindingFlags.GetProperty)
 
-      'sort the properties
-      Array.Sort(props, New IniSettingsSorter)
+        'sort the properties
+        Array.Sort(props, New IniSettingsSorter)
 
-      'go through each property
-      For Each prop As PropertyInfo In props
-        ' Properties marked HideFromUser are never listed.
-        If prop.GetCustomAttributes(GetType(INISettings.HideFromUserAttribute), False).Length <= 0 Then
-          Dim newItem As New ListViewItem(prop.Name)
+        'go through each property
+        For Each prop As PropertyInfo In props
+          ' Properties marked HideFromUser are never listed.
+          If prop.GetCustomAttributes(GetType(INISettings.HideFromUserAttribute), False).Length <= 0 Then
+            Dim newItem As New ListViewItem(prop.Name)
 
-          newItem.SubItems.Add(settingsType.InvokeMember(prop.Name, BindingFlags.GetProperty, Nothing, Globals.IniSettings, Nothing).ToString)
-          If prop.GetCustomAttributes(GetType(INISettings.CanOverrideAttribute), False).Length > 0 Then
-            newItem.SubItems.Add("Yes")
-          Else
-            newItem.SubItems.Add("No")
+            newItem.SubItems.Add(settingsType.InvokeMember(prop.Name, BindingFlags.GetProperty, Nothing, Globals.IniSettings, Nothing).ToString)
+            If prop.GetCustomAttributes(GetType(INISettings.CanOverrideAttribute), False).Length > 0 Then
+              newItem.SubItems.Add("Yes")
+            Else
+              newItem.SubItems.Add("No")
+            End If
+
+
+            lvSettings.Items.Add(newItem)
           End If
+        Next
 
-
-          lvSettings.Items.Add(newItem)
-        End If
-      Next
-
-      FormsHelpers.AutosizeListViewColumns(lvSettings)
-      lvSettings.EndUpdate()
+        FormsHelpers.AutosizeListViewColumns(lvSettings)
+      Finally
+        lvSettings.EndUpdate()
+      End Try
       _IsLoading = False
     Catch ex As Exception
       ExceptionHandler.HandleException(ex)
