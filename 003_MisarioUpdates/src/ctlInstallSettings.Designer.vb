@@ -356,7 +356,7 @@ Partial Class ctlInstallSettings
         Me.chkDay6.Name = "chkDay6"
         Me.chkDay6.Size = New System.Drawing.Size(44, 17)
         Me.chkDay6.TabIndex = 6
-        Me.chkDay6.Text = "Sun"
+        Me.chkDay6.Text = "Sat"
         Me.chkDay6.UseVisualStyleBackColor = True
         '
         'chkDay5
