@@ -54,7 +54,7 @@ Public Class ctlLocks
                 lvLocks.BeginInvoke(d)
             Else
 
-                If Not IsHandleCreated Then CreateHandle()
+                If Not IsHandleCreated Then Return
 
                 lvLocks.BeginUpdate()
 
@@ -127,6 +127,11 @@ Public Class ctlLocks
 #End Region
 
 #Region "Event Handlers"
+    Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
+        MyBase.OnHandleCreated(e)
+        If _Locks IsNot Nothing Then RefreshLocks()
+    End Sub
+
     Private Sub _Watcher_Changed(sender As Object, e As System.IO.FileSystemEventArgs) Handles _Watcher.Changed
         StartWatchTimer()
     End Sub
@@ -158,8 +163,9 @@ Public Class ctlLocks
     Private Sub _LoadWorker_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles _LoadWorker.DoWork
         Try
             ' Each load replaces _Locks with a new collection instead of clearing the old one.
-            _Locks = New Locks
-            _Locks.Load()
+            Dim loadedLocks As New Locks
+            loadedLocks.Load()
+            _Locks = loadedLocks
 
             RefreshLocks()
 
