@@ -55,17 +55,20 @@ Public Class ctlRemoteTasks
             splitconMain.Panel2Collapsed = True 'collapse the side panel
             lvTasks.Items.Clear()
             lvTasks.BeginUpdate()
+            Try
 
-            'add tasks
-            Dim MyList As New RemoteTaskHistory
-            MyList.Load()
+                'add tasks
+                Dim MyList As New RemoteTaskHistory
+                MyList.Load()
 
-            For Each item In MyList
-                AddItemToList(item)
-            Next
+                For Each item In MyList
+                    AddItemToList(item)
+                Next
 
-            FormsHelpers.AutosizeListViewColumns(lvTasks)
-            lvTasks.EndUpdate()
+                FormsHelpers.AutosizeListViewColumns(lvTasks)
+            Finally
+                lvTasks.EndUpdate()
+            End Try
         Catch ex As Exception
             Utility.Exceptions.ExceptionHandler.HandleException(ex)
         End Try
