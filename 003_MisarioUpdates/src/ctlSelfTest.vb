@@ -233,9 +233,11 @@ Public Class ctlSelfTest
             ' The summary row reports whether every step passed, not just the last one.
             StartTest("TEST COMPLETE")
             CompleteTest(Not fail, "")
-            SetTestRunning(False)
         Catch ex As Exception
+            CompleteTest(False)
             ExceptionHandler.HandleException(ex)
+        Finally
+            SetTestRunning(False)
         End Try
 
 
