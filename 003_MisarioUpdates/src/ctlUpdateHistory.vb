@@ -54,7 +54,8 @@ Public Class ctlUpdateHistory
             End If
             ' The control can be disposed before the posted call runs.
             If Me.IsDisposed Then Return
-            If Not Me.IsHandleCreated Then Me.CreateHandle()
+            ' Without a handle the list is filled when the handle is created on the UI thread.
+            If Not Me.IsHandleCreated Then Return
 
             Dim groupList As New Dictionary(Of String, ListViewGroup)
 
@@ -116,9 +117,9 @@ Public Class ctlUpdateHistory
                 ' install1.ico.
                 Select Case hist.Status
                     Case enumUpdateStatus.Installed
-                        item.ImageIndex = 2
-                    Case enumUpdateStatus.Ready_To_Install, enumUpdateStatus.Ready_To_Install_By_Support
                         item.ImageIndex = 0
+                    Case enumUpdateStatus.Ready_To_Install, enumUpdateStatus.Ready_To_Install_By_Support
+                        item.ImageIndex = 2
                     Case Else
                         item.ImageIndex = 1
                 End Select
@@ -161,6 +162,10 @@ Public Class ctlUpdateHistory
 
 #Region " Private Events "
 
+    Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
+        MyBase.OnHandleCreated(e)
+        If _History IsNot Nothing Then RefreshHistory()
+    End Sub
 
     Private Sub btnRefresh_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRefresh.Click
         LoadControlAsync()
@@ -235,7 +240,7 @@ Public Class ctlUpdateHistory
             End If
 
             Dim hist As UpdateHistoryItem = CType(lvUpdates.SelectedItems(0).Tag, UpdateHistoryItem)
-            ' There is no completion handler here; the list reloads when the manager raises
+            ' The completion handler only reports errors; the list reloads when the manager raises
             ' UpdateInstalled.
             _InstallWorker.RunWorkerAsync(hist)
         Catch ex As Exception
@@ -273,6 +278,10 @@ Public Class ctlUpdateHistory
         Catch
         End Try
 
+    End Sub
+
+    Private Sub _InstallWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles _InstallWorker.RunWorkerCompleted
+        If e.Error IsNot Nothing Then ExceptionHandler.HandleException(e.Error)
     End Sub
 
     Private Sub miDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles miDelete.Click
@@ -314,11 +323,12 @@ Public Class ctlUpdateHistory
     ''' </summary>
     Private Sub _LoadWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles _LoadWorker.DoWork
         Try
-            _History = _Manager.GetUpdateHistory
+            Dim loadedHistory As List(Of UpdateHistoryItem) = _Manager.GetUpdateHistory
             ' An ascending sort by release date followed by Reverse gives the newest release
             ' first.
-            _History.Sort(New ByDateHistoryComparer)
-            _History.Reverse()
+            loadedHistory.Sort(New ByDateHistoryComparer)
+            loadedHistory.Reverse()
+            _History = loadedHistory
             RefreshHistory()
 
         Catch ex As Exception
