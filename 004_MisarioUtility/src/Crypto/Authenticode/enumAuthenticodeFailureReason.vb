@@ -17,7 +17,7 @@ Namespace Crypto.Authenticode
         SigningCertificateMissing
         SigningCertificateRootMissing
         SigningCertificateRootNotTrusted
-        TimestampCertificateRootMissing = 8
+        TimestampCertificateRootMissing = 9
         TimestampCertificateRootNotTrusted = 10
     End Enum
 
