@@ -150,6 +150,7 @@ Public Class CryptoHelpers
                 initializationVector.AppendBytes(vectorBytes, 0, 16)
             Else
                 Dim vectorBytes() As Byte = System.Text.ASCIIEncoding.ASCII.GetBytes(iv)
+                If vectorBytes.Length < 16 Then ReDim Preserve vectorBytes(15)
                 initializationVector.AppendBytes(vectorBytes, 0, 16)
             End If
         End If
