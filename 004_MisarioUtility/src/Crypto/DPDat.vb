@@ -177,7 +177,7 @@ Namespace Crypto
             Dim bytes() As Byte
             bytes = System.Text.Encoding.UTF8.GetBytes(Value)
             bytes = EncryptValue(bytes)
-            Value = System.Text.Encoding.UTF8.GetString(bytes)
+            Value = System.Convert.ToBase64String(bytes)
             Return Value
         End Function
 
@@ -191,7 +191,7 @@ Namespace Crypto
 
         Public Function DecryptValue(ByVal EncryptedValue As String) As String
             Dim bytes() As Byte
-            bytes = System.Text.Encoding.UTF8.GetBytes(EncryptedValue)
+            bytes = System.Convert.FromBase64String(EncryptedValue)
             bytes = Me.DecryptValue(bytes)
             EncryptedValue = System.Text.Encoding.UTF8.GetString(bytes)
             Return EncryptedValue
@@ -220,19 +220,21 @@ Namespace Crypto
 
             'Open it up
             fs = New System.IO.FileStream(_FileName, FileMode.Open, System.IO.FileAccess.Read)
+            Try
+                'Decrypt the file
+                ms = New System.IO.MemoryStream(_Crypto.Decrypt(fs).Bytes)
+                ms.Seek(0, System.IO.SeekOrigin.Begin)
 
-            'Decrypt the file
-            ms = New System.IO.MemoryStream(_Crypto.Decrypt(fs).Bytes)
-            ms.Seek(0, System.IO.SeekOrigin.Begin)
-
-            'Load it into an XmlDocument
-            xr = New System.Xml.XmlTextReader(ms)
-            xr.XmlResolver = Nothing
-            xd.Load(xr)
-            xr.Close()
-            fs.Close()
-            fs.Dispose()
-            ms.Dispose()
+                'Load it into an XmlDocument
+                xr = New System.Xml.XmlTextReader(ms)
+                xr.XmlResolver = Nothing
+                xd.Load(xr)
+            Finally
+                If xr IsNot Nothing Then xr.Close()
+                fs.Close()
+                fs.Dispose()
+                If ms IsNot Nothing Then ms.Dispose()
+            End Try
 
             Properties = New SortedList
             xnl = xd.SelectNodes("/Configuration/Data/*")
