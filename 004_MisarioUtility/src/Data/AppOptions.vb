@@ -180,6 +180,8 @@ Namespace Data
                             reader.ReadStartElement()
                             If Type IsNot Nothing Then
                                 Me._Value = New XmlSerializer(Type).Deserialize(reader)
+                            Else
+                                reader.Skip()
                             End If
                             reader.ReadEndElement()
                         End If
@@ -376,6 +378,9 @@ Namespace Data
 
                 ' The old key is removed before the new one is added, so replacing an entry with
                 ' one of the same key succeeds.
+                If Dictionary.ContainsKey([New].Key) AndAlso Dictionary([New].Key) IsNot Old Then
+                    Throw New ArgumentException("An entry with the same key already exists.", "value")
+                End If
                 Dictionary.Remove(Old.Key)
                 Dictionary.Add([New].Key, [New])
 
@@ -430,11 +435,12 @@ Namespace Data
             End If
 
             Dim col As AppOptions
+            Dim fs As FileStream = Nothing
             ' A missing file yields an empty collection, not an error.
             If Not File.Exists(sPath) Then
                 col = New AppOptions
             Else
-                Dim fs As New FileStream(sPath, FileMode.Open)
+                fs = New FileStream(sPath, FileMode.Open, FileAccess.Read)
 
                 col = ClassSerialization.DeserializeObjectFromXmlStream(Of AppOptions)(fs)
                 fs.Close()
@@ -464,6 +470,7 @@ Err:
                 Case MsgBoxResult.Ignore
                     Resume Next
                 Case MsgBoxResult.Abort
+                    If fs IsNot Nothing Then fs.Dispose()
             End Select
 
             Return True
@@ -510,6 +517,8 @@ Err:
                 Case MsgBoxResult.Ignore
                     Resume Next
                 Case MsgBoxResult.Abort
+                    If fs IsNot Nothing Then fs.Dispose()
+                    Return False
             End Select
 
             Return True
