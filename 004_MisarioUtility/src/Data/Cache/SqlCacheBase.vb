@@ -12,9 +12,9 @@ Namespace Data.Cache
 #Region " SQL Parsing "
 
         Protected Function ParseWhereClause(ByVal sSQL As String) As String
-            ' The greedy run in the first branch stops before the last ORDER BY, and the second
-            ' branch takes WHERE to the end when no ORDER BY follows.
-            Dim _rx As New Regex("(?<whereclause>\bWHERE\b[\W\w\s]+(?=ORDER BY))|(?<whereclause>\bWHERE\b[\W\w\s]+)", RegexOptions.IgnoreCase)
+            ' The greedy run in the first branch stops before the first GROUP BY or HAVING, else
+            ' before the last ORDER BY, and the second branch takes WHERE to the end when none follows.
+            Dim _rx As New Regex("(?<whereclause>\bWHERE\b(?:(?!\bGROUP BY\b|\bHAVING\b)[\W\w\s])+(?=GROUP BY|HAVING|ORDER BY))|(?<whereclause>\bWHERE\b[\W\w\s]+)", RegexOptions.IgnoreCase)
             Dim _match As Match = _rx.Match(sSQL)
             Dim _result As String = ""
 
