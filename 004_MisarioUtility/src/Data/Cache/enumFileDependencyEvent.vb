@@ -20,7 +20,7 @@ Namespace Data.Cache
         Created = 2
         Deleted = 4
         Renamed = 8
-        [Error] = 22
+        [Error] = 16
         FileSystemModified_All = Changed Or Created Or Deleted Or Renamed
     End Enum
 
