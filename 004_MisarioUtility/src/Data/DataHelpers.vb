@@ -80,7 +80,7 @@ ErrHandler:
 
             Dim ex As Exception = Err.GetException
             If TypeOf ex Is System.IO.FileNotFoundException Then
-                MsgBox("I could not find or access the file """ & CType(ex, System.IO.FileNotFoundException).FileName & """, which is necessary to run this application.  Please ensure this file exists, that your network permissions allow access to it and try again.", MsgBoxStyle.Critical + MsgBoxStyle.OkCancel + MsgBoxStyle.YesNo)
+                MsgBox("I could not find or access the file """ & CType(ex, System.IO.FileNotFoundException).FileName & """, which is necessary to run this application.  Please ensure this file exists, that your network permissions allow access to it and try again.", MsgBoxStyle.Critical + MsgBoxStyle.OkOnly)
             End If
 
         End Function
@@ -220,13 +220,13 @@ ErrHandler:
         Public Shared Function ToUTCTimeString(dtLocal As Date) As String
             ' Local and Unspecified values are treated as local time and converted. Utc values are
             ' unchanged. Example: 2015-06-03 14:25:07 UTC gives "2015-06-03T14:25:07+00:00".
-            Return dtLocal.ToUniversalTime.ToString(UTCDateFormat)
+            Return dtLocal.ToUniversalTime.ToString(UTCDateFormat, System.Globalization.CultureInfo.InvariantCulture)
         End Function
 
         Public Shared Function ToUTCTimeStringUnspecified(dtLocal As Date) As String
             ' There is no conversion. The caller must already hold UTC, because "+00:00" is
             ' written regardless.
-            Return dtLocal.ToString(UTCDateFormat)
+            Return dtLocal.ToString(UTCDateFormat, System.Globalization.CultureInfo.InvariantCulture)
         End Function
 
         Public Shared Function FromUTCTimeString(sUTC As String) As Date
@@ -260,18 +260,19 @@ ErrHandler:
                     Dim sSign As String = mtch.Groups("OffsetSign").Value
                     Dim OffsetHour As Integer = Val(mtch.Groups("OffsetHour").Value)
                     Dim OffsetMinute As Integer = Val(mtch.Groups("OffsetMinute").Value)
-                    ' Any failure from here on, such as an out-of-range field, ends in the empty
-                    ' Catch. No match does the same, and both return the default Date 0001-01-01.
+                    ' Any failure from here on, such as an out-of-range field, is passed on to the
+                    ' caller. No match returns the default Date 0001-01-01.
                     Dim dt As DateTime = New DateTime(iYear, iMonth, iDay, iHour, iMinute, iSecond)
-                    If sSign = "+" Then
+                    If sSign = "-" Then
                         dt = dt.AddHours(OffsetHour)
                         dt = dt.AddMinutes(OffsetMinute)
-                    ElseIf sSign = "-" Then
+                    ElseIf sSign = "+" Then
                         dt = dt.AddHours(0 - OffsetHour)
                         dt = dt.AddMinutes(0 - OffsetMinute)
                     End If
                     Return dt
                 Catch
+                    Throw
                 End Try
             End If
         End Function
