@@ -359,8 +359,15 @@ Namespace Data
             'Create the command object.
             Dim oCm As DbCommand = _Provider.CreateCommand(sSQL, CommandTimeout)
 
-            'Execute the function.
-            oRet = oCm.ExecuteReader(CommandBehavior.CloseConnection)
+            Try
+                'Execute the function.
+                oRet = oCm.ExecuteReader(CommandBehavior.CloseConnection)
+            Catch
+                If oCm.Connection IsNot Nothing Then oCm.Connection.Dispose()
+                Throw
+            Finally
+                oCm.Dispose()
+            End Try
 
             'Increase the count
             RegisterDatabaseHit()
@@ -388,11 +395,14 @@ Namespace Data
             'And increase the hit count
             sSQL = AddTraceInfoToSQL(sSQL)
 
-            'Execute the function.
-            oRet = oCm.ExecuteScalar
-
-            'Close and destroy the command
-            oCm.Dispose()
+            Try
+                'Execute the function.
+                oRet = oCm.ExecuteScalar
+            Finally
+                'Close and destroy the command and the connection CreateCommand opened for it
+                If oCm.Connection IsNot Nothing Then oCm.Connection.Dispose()
+                oCm.Dispose()
+            End Try
 
             'Increate the database count
             RegisterDatabaseHit()
@@ -427,12 +437,14 @@ Namespace Data
                 oCmd = _Provider.CreateCommand("SET PARSEONLY ON", oCnx, -1)
                 oCmd.ExecuteNonQuery()
 
+                oCmd.Dispose()
                 'Create the command object.
                 oCmd = _Provider.CreateCommand(sSQL, oCnx, -1)
 
                 'Execute the function.
                 oCmd.ExecuteNonQuery()
 
+                oCmd.Dispose()
                 'Set the Parseonly property to OFF.
                 oCmd = _Provider.CreateCommand("SET PARSEONLY OFF", oCnx, -1)
                 ' Switched off before the connection is disposed, so the session does not stay in
