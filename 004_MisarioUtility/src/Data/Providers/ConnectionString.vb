@@ -147,7 +147,18 @@ Namespace Data.Providers
 	Public Class ConnectionStringItem
 		Inherits NameValueStringPair
 		Overrides Function ToString() As String
-			Return _Key & "=" & _Value
+			Return _Key & "=" & QuoteValue(_Value)
+		End Function
+
+		Private Shared Function QuoteValue(ByVal value As String) As String
+			If value Is Nothing OrElse value.IndexOfAny(New Char() {";"c, "="c, """"c, "'"c}) < 0 Then
+				Return value
+			End If
+			' A value that Parse took already quoted, such as Application Name='x', stays as written.
+			If value.Length > 1 AndAlso (value(0) = "'"c OrElse value(0) = """"c) AndAlso value(value.Length - 1) = value(0) Then
+				Return value
+			End If
+			Return """" & value.Replace("""", """""") & """"
 		End Function
 
 		Friend Sub New(ByVal key As String)
