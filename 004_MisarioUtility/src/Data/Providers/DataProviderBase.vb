@@ -96,7 +96,7 @@ Namespace Data.Providers
 			If s.Length > 1 Then
 				s &= " "
 			End If
-			s &= dtInput.ToString("HH:mm:ss")
+			s &= dtInput.ToString("HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture)
 			s &= sQuote
 			Return s
 		End Function
@@ -107,7 +107,7 @@ Namespace Data.Providers
 			Dim s As String = ""
 			Dim sQuote As String = "'"
 			s = sQuote
-			Return s & dtInput.ToString("HH:mm:ss") & sQuote
+			Return s & dtInput.ToString("HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture) & sQuote
 		End Function
 		''' <summary>
 		''' An empty, unparsable or Nothing input gives the unquoted keyword NULL, and parse errors
@@ -164,13 +164,13 @@ Namespace Data.Providers
 		End Function
 
 		''' <summary>
-		''' Returns the text after the first WHERE, up to the last ORDER BY if there is one, else to
-		''' the end. The result is "" when there is no WHERE. Substring(6) removes "WHERE" and the
-		''' character after it. One pass of double-space replacement only halves longer runs. Braces
-		''' inside quoted GUID literals are removed.
+		''' Returns the text after the first WHERE, up to the first GROUP BY or HAVING, else the last
+		''' ORDER BY if there is one, else to the end. The result is "" when there is no WHERE.
+		''' Substring(6) removes "WHERE" and the character after it. One pass of double-space
+		''' replacement only halves longer runs. Braces inside quoted GUID literals are removed.
 		''' </summary>
 		Public Function ParseWhereClause(ByVal sSQL As String) As String
-			Dim rx As New Regex("(?<whereclause>\bWHERE\b[\W\w\s]+(?=ORDER BY))|(?<whereclause>\bWHERE\b[\W\w\s]+)", RegexOptions.IgnoreCase)
+			Dim rx As New Regex("(?<whereclause>\bWHERE\b(?:(?!\bGROUP BY\b|\bHAVING\b)[\W\w\s])+(?=GROUP BY|HAVING|ORDER BY))|(?<whereclause>\bWHERE\b[\W\w\s]+)", RegexOptions.IgnoreCase)
 			Dim m As Match = rx.Match(sSQL)
 			Dim s As String = ""
 			If m.Success Then
