@@ -18,15 +18,19 @@ Namespace Data.Providers
 		''' </summary>
 		Public Overrides Function CreateDatabase(ByVal DatabaseName As String) As Boolean
 			Dim bSuccess As Boolean = False
+			Dim cmd As SqlCommand = Nothing
 			Try
 				Dim ssql As String = "CREATE DATABASE [" & DatabaseName.Replace("]", "]]") & "]"
-				Dim cmd As SqlCommand = CreateCommand(ssql)
+				cmd = CreateCommand(ssql)
 				cmd.ExecuteNonQuery()
-				cmd.Connection.Close()
-				cmd.Dispose()
 				bSuccess = True
 			Catch
 				bSuccess = False
+			Finally
+				If cmd IsNot Nothing Then
+					cmd.Connection.Close()
+					cmd.Dispose()
+				End If
 			End Try
 			Return bSuccess
 		End Function
@@ -89,6 +93,7 @@ Namespace Data.Providers
 						End If
 					Next
 				End If
+				SqlCmd.Connection.Close()
 				SqlCmd.Dispose()
 				SqlCA.Dispose()
 				dt.Dispose()
