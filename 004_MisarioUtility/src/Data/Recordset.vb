@@ -241,7 +241,7 @@ Namespace Data
             Set(ByVal value As DbConnection)
                 ' An error while disposing is ignored, and the new value is still stored.
                 On Error Resume Next 'this can occur when the current Select Command Connection is replacing the ActiveConnection
-                If Not IsNothing(_ActiveConnection) Then
+                If Not IsNothing(_ActiveConnection) AndAlso _ActiveConnection IsNot value Then
                     _ActiveConnection.Dispose()
                 End If
                 _ActiveConnection = value
@@ -402,7 +402,7 @@ Namespace Data
             ' Open(DataTable) or the DataTable property under another name is not found. After a
             ' successful update the adapter accepts the changes, so a second Update sends only
             ' newer edits.
-            da.Update(ds)
+            RunAdapterUpdate(da, ds)
             da.Dispose()
             'From MSDN article: As with the Fill method, if the connection is closed, the Update method opens it, 
             'retrieves the data, and then closes it. However, if it is already open, the Update method leaves it open.
@@ -421,6 +421,18 @@ Namespace Data
             End Select
         End Sub
 
+        ''' <summary> Runs the adapter update, releasing the adapter, table and connection if it fails </summary>
+        Private Sub RunAdapterUpdate(ByVal da As DataAdapter, ByVal ds As DataSet)
+            Try
+                da.Update(ds)
+            Catch ex As Exception
+                da.Dispose()
+                ds.Tables.RemoveAt(0)
+                _ActiveConnection.Close()
+                Throw
+            End Try
+        End Sub
+
         ''' <summary> Deletes the current record in the DataTable </summary>
         Public Sub Delete()
             If CursorType <> enumCursorType.Dynamic Then
@@ -429,7 +441,7 @@ Namespace Data
             If Not IsNothing(_Table) AndAlso _CurrentRecord >= 0 Then
                 ' The cursor is not moved. The following row takes over this view position, and
                 ' removing the last row leaves the cursor past the end, so EOF is True.
-                _Table.Rows.Remove(_Table.DefaultView.Item(_CurrentRecord).Row)
+                _Table.DefaultView.Item(_CurrentRecord).Row.Delete()
                 Exit Sub
                 Select Case HandleError(Err, True)
                     Case MsgBoxResult.Retry
@@ -477,15 +489,15 @@ Namespace Data
             Next
             For Each drv As DataRowView In dv
                 Dim dr As DataRow = tbl.NewRow
-                ' A column that fails to copy abandons the rest of that row's columns, but the row
-                ' is still added with what was copied. Rows.Add can still throw on a constraint
+                ' A column that fails to copy, such as a computed one, is left unset and the
+                ' remaining columns are still copied. Rows.Add can still throw on a constraint
                 ' such as a non-null column.
-                Try
-                    For Each str As String In ColumnNames
+                For Each str As String In ColumnNames
+                    Try
                         dr.Item(str) = drv.Item(str)
-                    Next
-                Catch ex As Exception
-                End Try
+                    Catch ex As Exception
+                    End Try
+                Next
                 ' Rows added this way have RowState Added, so an Update would try to insert every
                 ' one.
                 tbl.Rows.Add(dr)
@@ -502,12 +514,14 @@ Namespace Data
                     AddNew()
                 End If
                 If Not EOF Then
+                    ' Taken once: a copied value can move the row in a sorted or filtered view.
+                    Dim row As DataRow = _Table.DefaultView.Item(_CurrentRecord).Row
                     For n As Integer = 0 To dr.Table.Columns.Count - 1
                         Dim str As String = dr.Table.Columns.Item(n).ColumnName
                         ' Columns are matched by name, which the column collection compares
                         ' without regard to case. Source columns missing here are skipped.
                         If _Table.Columns.Contains(str) Then
-                            _Table.Rows(_CurrentRecord)(_Table.Columns(str).Ordinal) = dr(n)
+                            row(_Table.Columns(str).Ordinal) = dr(n)
                         End If
                     Next
                 End If
@@ -575,6 +589,12 @@ Namespace Data
             ' Needs the Database passed to New(db); the parameterless constructor leaves _Database
             ' as Nothing.
             cmd = _Database.Provider.CreateCommand(_SQL, _ActiveConnection, CommandTimeout)
+            If Not _SelectCommand Is Nothing AndAlso _SelectCommand.CommandText <> _SQL Then
+                ' Commands built for a different query do not fit this one.
+                Me.InsertCommand = Nothing
+                Me.UpdateCommand = Nothing
+                Me.DeleteCommand = Nothing
+            End If
             ' Set through the property so the previous select command is disposed.
             Me.SelectCommand = cmd
             If Not params Is Nothing AndAlso params.Length > 0 Then
@@ -1303,8 +1323,8 @@ L0:
                 Set(ByVal value As Image)
                     Try
                         ' PNG is always written, so the original image format is not kept. Any
-                        ' exception, including one from SetColumnValue, is swallowed, so a failed
-                        ' write leaves the field unchanged without notice.
+                        ' exception, including one from SetColumnValue, is passed on to the
+                        ' caller.
                         If Not IsNothing(value) Then
                             Dim ms As New MemoryStream
                             value.Save(ms, System.Drawing.Imaging.ImageFormat.Png)
@@ -1315,6 +1335,7 @@ L0:
                             Me.Value = DBNull.Value
                         End If
                     Catch ex As Exception
+                        Throw
                     End Try
                 End Set
             End Property
@@ -1353,6 +1374,7 @@ L0:
                             Me.Value = DBNull.Value
                         End If
                     Catch ex As Exception
+                        Throw
                     End Try
                 End Set
             End Property
@@ -1367,7 +1389,7 @@ L0:
                         If Len(str) > 0 Then '9-18-08: emergency fix when decrypting length issue
                             Dim dat() As Byte = Convert.FromBase64String(str)
                             Dim crypt As New Misario.Utility.Crypto.DPDat
-                            Dim ascii As New System.Text.ASCIIEncoding()
+                            Dim ascii As New System.Text.UTF8Encoding()
                             dat = crypt.DecryptValue(dat)
                             str = ascii.GetString(dat)
                             Return str
@@ -1382,9 +1404,9 @@ L0:
                     Try
                         If Not IsNothing(value) AndAlso Len(value) > 0 Then '9-18-08: emergency fix when decrypting len issue
                             Dim crypt As New Misario.Utility.Crypto.DPDat
-                            Dim ascii As New System.Text.ASCIIEncoding()
-                            ' ASCII encoding turns any character above 127 into '?', so only 7-bit
-                            ' text survives the round trip.
+                            Dim ascii As New System.Text.UTF8Encoding()
+                            ' UTF-8 encodes every character; plain 7-bit text gives the same bytes
+                            ' as ASCII.
                             Dim b() As Byte = ascii.GetBytes(value)
                             b = crypt.EncryptValue(b)
                             ' The stored value is Base64 text, about four characters for every
@@ -1411,7 +1433,7 @@ L0:
                             Dim b() As Byte = CType(o, Byte())
                             Dim ms As New MemoryStream(b)
                             Dim z As New System.IO.Compression.GZipStream(ms, System.IO.Compression.CompressionMode.Decompress, True)
-                            Dim ascii As New System.Text.ASCIIEncoding()
+                            Dim ascii As New System.Text.UTF8Encoding()
                             Dim outStream As New MemoryStream
                             z.CopyTo(outStream)
                             b = outStream.ToArray
@@ -1432,7 +1454,7 @@ L0:
                     Try
                         ' Empty text and Nothing are stored as DBNull, so both read back as "".
                         If Not IsNothing(value) AndAlso Len(value) > 0 Then
-                            Dim ascii As New System.Text.ASCIIEncoding()
+                            Dim ascii As New System.Text.UTF8Encoding()
                             Dim b() As Byte = ascii.GetBytes(value)
                             Dim ms As New MemoryStream
                             Dim z As New System.IO.Compression.GZipStream(ms, System.IO.Compression.CompressionMode.Compress, True)
