@@ -79,7 +79,8 @@ DBErrorHandler:
             ' A missing key is created, then opened again so the returned key has the requested
             ' writability; callers close the key they get.
             If IsNothing(rkMisario) Then
-                Microsoft.Win32.Registry.LocalMachine.CreateSubKey(RegistryRoot)
+                rkMisario = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(RegistryRoot)
+                If Not IsNothing(rkMisario) Then rkMisario.Close()
                 rkMisario = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(RegistryRoot, writable)
             End If
 
