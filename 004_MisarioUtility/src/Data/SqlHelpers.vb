@@ -1,3 +1,4 @@
+Imports System.Globalization
 Imports Misario.Utility.Exceptions
 
 Namespace Data
@@ -30,7 +31,7 @@ Public Class SqlHelpers
             If Right$(vGUID, 1) <> "}" Then vGUID = vGUID & "}"
 
             ' put single quotes around it
-            sqlGUID = "'" & vGUID & "'"
+            sqlGUID = "'" & Replace(vGUID, "'", "''") & "'"
         Else
             sqlGUID = "Null"
         End If
@@ -46,8 +47,8 @@ ErrorHandler:
 
     ''' <summary>
     ''' Access needs # delimiters; other targets get single quotes. Dates on or before 1899-12-30
-    ''' are written as that literal date. The date part follows the current culture's short format,
-    ''' and the time is always appended.
+    ''' are written as that literal date. The date part is written as yyyy-MM-dd,
+    ''' and the time is always appended as HH:mm:ss.
     ''' </summary>
     Public Shared Function sqlDate(ByVal dSQLDate As Date, Optional ByVal bTimeOnly As Boolean = False, Optional ByVal bForceAccess As Boolean = False) As String
 
@@ -65,7 +66,7 @@ ErrorHandler:
         If Not bTimeOnly Then
             ' Convert to sqlDate
             If DateValue(CStr(dSQLDate)) > #12/30/1899# Then
-                sTmp = sTmp & DateValue(CStr(dSQLDate)).ToShortDateString
+                sTmp = sTmp & DateValue(CStr(dSQLDate)).ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
             Else
                 sTmp = sTmp & "1899-12-30"
             End If
@@ -74,7 +75,7 @@ ErrorHandler:
         ' Length above 1 means a date was written, so a space separates it from the time. In
         ' time-only mode, sTmp still holds just the delimiter.
         If Len(sTmp) > 1 Then sTmp = sTmp & " "
-        sTmp = sTmp & CDate(dSQLDate).ToLongTimeString
+        sTmp = sTmp & CDate(dSQLDate).ToString("HH:mm:ss", CultureInfo.InvariantCulture)
 
         sqlDate = sTmp & sDateDeterminant
 
