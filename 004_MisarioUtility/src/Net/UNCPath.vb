@@ -66,10 +66,10 @@ Namespace Net
                 Me._unc = Me._path
                 ExceptionHandler.HandleException(ex)
             End Try
-            ' File and Directory are set only when LastError is 0. For any other code, including
-            ' ERROR_NOT_CONNECTED for local drives, both stay Nothing, and GetUNCFile and
+            ' File and Directory are set when LastError is 0 or the path is on a local drive. For
+            ' any other code both stay Nothing, and GetUNCFile and
             ' GetUNCDir return Nothing.
-            If Me.LastError = 0 Then
+            If Me.LastError = 0 OrElse Me.IsLocal Then
                 ' Existence is checked on the original path. A path that is not an existing file
                 ' is treated as a directory, even when nothing exists there.
                 Me._isfile = System.IO.File.Exists(Path)
