@@ -12,16 +12,22 @@ Imports Misario.Utility.IO
 
 Namespace Security
 Public Class SecurityHelpers
+  <DllImport("kernel32.dll", SetLastError:=True)> _
+  Private Shared Function CloseHandle(ByVal hObject As IntPtr) As Boolean
+  End Function
+
   ''' <summary>
   ''' Checks a user name and password with LogonUser using a network logon. Returns True only when
   ''' the call succeeds.
   ''' </summary>
   Public Shared Function ValidateNTLogin(ByVal Username As String, ByVal Password As String, ByVal Domain As String) As Boolean
     Dim hToken As IntPtr = IntPtr.Zero
-    Return LogonUser(Username, Domain, _
+    Dim bOk As Boolean = LogonUser(Username, Domain, _
     Password, Win32.Constants.LOGON32_LOGON_NETWORK, _
     Win32.Constants.LOGON32_PROVIDER_DEFAULT, _
     hToken) <> 0
+    If hToken <> IntPtr.Zero Then CloseHandle(hToken)
+    Return bOk
 
 
   End Function
@@ -84,6 +90,7 @@ Public Class SecurityHelpers
         If GetTokenInformation(pHA, TOKEN_INFORMATION_CLASS.TokenElevation, tmpTE, Marshal.SizeOf(tmpTE), intRet) AndAlso (intRet = Marshal.SizeOf(tmpTE)) Then
           blnRetVal = (tmpTE.TokenIsElevated <> 0)
         End If
+        CloseHandle(pHA)
       End If
 
       Return blnRetVal
@@ -105,6 +112,7 @@ Public Class SecurityHelpers
         If GetTokenInformation(pHA, TOKEN_INFORMATION_CLASS.TokenElevationType, tmpElev, Marshal.SizeOf(tmpTE), intRet) AndAlso intRet = Marshal.SizeOf(tmpTE) Then
           tmpPrivInfo = tmpElev
         End If
+        CloseHandle(pHA)
       End If
       Return tmpPrivInfo
     End Get
