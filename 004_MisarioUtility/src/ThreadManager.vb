@@ -78,7 +78,7 @@ Public Class ThreadManager
     If IsNothing(method) Then Throw New ArgumentNullException("method")
     Dim thrd As New Thread(method)
     ' A foreground thread keeps the process running until it ends.
-    thrd.IsBackground = False : thrd.Name = name
+    thrd.Priority = priority : thrd.IsBackground = False : thrd.Name = name
     OnThreadCreated(name, priority, False)
     Return thrd
   End Function
