@@ -7,9 +7,9 @@ Namespace Win32
         ''' <summary>
         ''' Fields stay in this order to match the native WM_COPYDATA layout.
         ''' </summary>
-        Public dwData As Integer
+        Public dwData As IntPtr
         Public cbData As Integer
-        Public lpData As Integer
+        Public lpData As IntPtr
     End Structure
 
 End Namespace
