@@ -237,11 +237,14 @@ Namespace Controls.Animation
         ''' <param name="frames">List of icons</param>
         Public Sub SetAnimation(ByVal frames As List(Of AnimationFrameIcon))
 
-            DisposeIcons()
-            ' Only references are copied, so the caller's AnimationFrameIcon objects are the same
-            ' ones held here. A later SetIcon, SetAnimation or Dispose sets their Icon to Nothing.
-            _Frames.AddRange(frames.ToArray)
-            StartAnim()
+            SyncLock _Frames
+                StopAnim()
+                DisposeIcons()
+                ' Only references are copied, so the caller's AnimationFrameIcon objects are the same
+                ' ones held here. A later SetIcon, SetAnimation or Dispose sets their Icon to Nothing.
+                _Frames.AddRange(frames.ToArray)
+                StartAnim()
+            End SyncLock
 
         End Sub
 
@@ -297,21 +300,24 @@ Namespace Controls.Animation
         ''' Show next animation icon
         ''' </summary>
         Private Sub _AnimationTimer_Elapsed(ByVal sender As System.Object, ByVal e As System.Timers.ElapsedEventArgs) Handles _AnimationTimer.Elapsed
-            ' After the last frame the loop wraps to the first. With 3 frames the order is 0, 1,
-            ' 2, 0, 1, ...
-            If _CurrentIcon = _Frames.Count - 1 Then
-                SetIcon(0)
-            Else
-                SetIcon(_CurrentIcon + 1)
-            End If
-            ' A stop that lands during this handler still advances one frame but ends the loop
-            ' here.
-            If _IsRunning Then
-                ' _CurrentIcon has already moved to the frame now shown, so its own duration is
-                ' the one used.
-                _AnimationTimer.Interval = _Frames(_CurrentIcon).Milliseconds
-                _AnimationTimer.Start()
-            End If
+            SyncLock _Frames
+                If _NotifyIcon Is Nothing Then Exit Sub
+                ' After the last frame the loop wraps to the first. With 3 frames the order is 0, 1,
+                ' 2, 0, 1, ...
+                If _CurrentIcon = _Frames.Count - 1 Then
+                    SetIcon(0)
+                Else
+                    SetIcon(_CurrentIcon + 1)
+                End If
+                ' A stop that lands during this handler still advances one frame but ends the loop
+                ' here.
+                If _IsRunning Then
+                    ' _CurrentIcon has already moved to the frame now shown, so its own duration is
+                    ' the one used.
+                    _AnimationTimer.Interval = _Frames(_CurrentIcon).Milliseconds
+                    _AnimationTimer.Start()
+                End If
+            End SyncLock
         End Sub
 
         Private Sub _NotifyIcon_BalloonTipClicked(ByVal sender As Object, ByVal e As System.EventArgs) Handles _NotifyIcon.BalloonTipClicked
@@ -349,7 +355,7 @@ Namespace Controls.Animation
         ''' <param name="text">Text for the Notifications</param>
         Public Sub New(ByVal text As String)
 
-            _NotifyIcon.Text = text
+            _NotifyIcon.Text = Left(text, 63)
             ' The icon is shown at once; the other constructors set the icon or frames only after
             ' this.
             _NotifyIcon.Visible = True
@@ -387,14 +393,16 @@ Namespace Controls.Animation
             If Not Me.disposedValue Then
                 If disposing Then
                     ' Dispose managed resources here.
-                    StopAnim()
-                    ' The icon is cleared and hidden before Dispose so the tray entry is removed.
-                    _NotifyIcon.Icon = Nothing
-                    _NotifyIcon.Visible = False
-                    _NotifyIcon.Dispose()
-                    ' Members that forward to _NotifyIcon must not be used after Dispose.
-                    _NotifyIcon = Nothing
-                    DisposeIcons()
+                    SyncLock _Frames
+                        StopAnim()
+                        ' The icon is cleared and hidden before Dispose so the tray entry is removed.
+                        _NotifyIcon.Icon = Nothing
+                        _NotifyIcon.Visible = False
+                        _NotifyIcon.Dispose()
+                        ' Members that forward to _NotifyIcon must not be used after Dispose.
+                        _NotifyIcon = Nothing
+                        DisposeIcons()
+                    End SyncLock
                 End If
             End If
             ' Set even when disposing is False, so any later call does nothing.
