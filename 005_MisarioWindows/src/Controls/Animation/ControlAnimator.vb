@@ -22,6 +22,8 @@ Public Class ControlAnimator(Of T As {New, IControlMover})
     ''' </summary>
     Private WithEvents _Timer As New System.Timers.Timer(1000 / 30)
     Private _Rand As New Random(BitConverter.ToInt32(Guid.NewGuid().ToByteArray, 0))
+    Private _Running As Boolean
+    Private ReadOnly _RunLock As New Object
 #End Region
 
 
@@ -99,7 +101,10 @@ Public Class ControlAnimator(Of T As {New, IControlMover})
             ' Each tick fires once. The Elapsed handler restarts the timer only after the frame,
             ' so ticks cannot pile up.
             _Timer.AutoReset = False
-            _Timer.Start()
+            SyncLock _RunLock
+                _Running = True
+                _Timer.Start()
+            End SyncLock
         Catch ex As Exception
         End Try
     End Sub
@@ -115,7 +120,10 @@ Public Class ControlAnimator(Of T As {New, IControlMover})
                 Exit Sub
             End If
 
-            _Timer.Stop()
+            SyncLock _RunLock
+                _Running = False
+                _Timer.Stop()
+            End SyncLock
 
             ' Layout is suspended so the parent and every child are put back in one pass.
             _Parent.Control.SuspendLayout()
@@ -145,6 +153,10 @@ Public Class ControlAnimator(Of T As {New, IControlMover})
                 Exit Sub
             End If
 
+            If Not _Running Then
+                Exit Sub
+            End If
+
             _Parent.Control.SuspendLayout()
             For Each i As T In _Movers
                 i.Move()
@@ -158,7 +170,11 @@ Public Class ControlAnimator(Of T As {New, IControlMover})
         _Timer.Stop()
         Me.Move()
         Thread.Sleep(0)
-        _Timer.Start()
+        SyncLock _RunLock
+            If _Running Then
+                _Timer.Start()
+            End If
+        End SyncLock
     End Sub
 
     Public Sub New(parent As Control)
