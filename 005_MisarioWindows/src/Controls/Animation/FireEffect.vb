@@ -128,9 +128,9 @@ Public Class FireEffect
             endColour = BaseColours(1)
 
           
-            ' dropSize grows with the picture. A 100-pixel picture gives _FlameHeight 34 and 68
-            ' black entries at the cold end of the palette.
-            Dim dropSize As Integer = _FlameHeight * 2
+            ' dropSize grows with the picture, up to one section. A 100-pixel picture gives
+            ' _FlameHeight 34 and 68 black entries at the cold end of the palette.
+            Dim dropSize As Integer = Math.Min(_FlameHeight * 2, sectionLength)
             For i As Integer = 0 To dropSize - 1
                 _Palette(i) = Color.Black
             Next
@@ -157,7 +157,9 @@ Public Class FireEffect
                                                         gDiff + gStep * iColour, _
                                                         bDiff + bStep * iColour)
                 Dim newPosition As Integer = CType(iColour * nextPos, Integer)
-                _Palette(newPosition + (sectionLength - dropSize)) = newColour
+                If dropSize < sectionLength Then
+                    _Palette(newPosition + (sectionLength - dropSize)) = newColour
+                End If
             Next
         Catch ex As Exception
             ExceptionHandler.HandleException(ex)
@@ -204,6 +206,11 @@ Public Class FireEffect
                 _Control.Controls.Remove(_PictureBox)
                 _PictureBox.Dispose()
                 _PictureBox = Nothing
+                ' The snapshot taken in OnStart belongs to this effect alone.
+                If _OriginalImage IsNot Nothing Then
+                    _OriginalImage.Dispose()
+                    _OriginalImage = Nothing
+                End If
             End If
         Catch ex As Exception
             ExceptionHandler.HandleException(ex)
