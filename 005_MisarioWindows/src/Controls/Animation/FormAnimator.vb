@@ -45,6 +45,7 @@ Namespace Controls.Animation
 		Private _ParentClientRectangle As Rectangle = Rectangle.Empty
 		Private _MouseDownTime As DateTime
 		Private _MouseDownPosition As Point = Point.Empty
+		Private _Running As Boolean = False
 
 #End Region
 
@@ -74,7 +75,7 @@ Namespace Controls.Animation
 
 		Private Sub Move()
 			Try
-				If _Form IsNot Nothing AndAlso Not _MouseDown Then
+				If _Form IsNot Nothing AndAlso Not _MouseDown AndAlso _Running Then
 					' Elapsed is raised off the UI thread, so the step reruns on the form's thread
 					' and the timer thread waits until it finishes.
 					If _Form.InvokeRequired Then
@@ -135,7 +136,7 @@ Namespace Controls.Animation
 			' never overlap.
 			_Timer.Stop()
 			Move()
-			_Timer.Start()
+			If _Running Then _Timer.Start()
 		End Sub
 
 #End Region
@@ -164,6 +165,8 @@ Namespace Controls.Animation
 				' A 100 px drag to the right gives 100 / 0.25 / 10 = 40.
 				_XVelocity = -CSng(displacementX / secondsPassed) / 10
 				_YVelocity = -CSng(displacementY / secondsPassed) / 10
+				If Single.IsNaN(_XVelocity) Then _XVelocity = 0.0!
+				If Single.IsNaN(_YVelocity) Then _YVelocity = 0.0!
 
 				' A release within the same tick gives an unbounded speed, so these clamps hold it
 				' to ±50.
@@ -179,7 +182,7 @@ Namespace Controls.Animation
 			Try
 				Select Case CType(e.Message.Msg, WindowMessages)
 					Case WindowMessages.NCMouseMove
-						If System.Windows.Forms.Control.MouseButtons = MouseButtons.Left Then
+						If (System.Windows.Forms.Control.MouseButtons And MouseButtons.Left) = MouseButtons.None Then
 							If _MouseDown Then '**Just to be sure.
 								_MouseDown = False
 								OnMouseUp()
@@ -219,6 +222,7 @@ Namespace Controls.Animation
 				_FormHook.AddMessageFilter(WindowMessages.NCLButtonDown)
 
 				_Timer.AutoReset = False
+				_Running = True
 				_Timer.Start()
 			Catch ex As Exception
 			End Try
@@ -232,6 +236,7 @@ Namespace Controls.Animation
 					Return
 				End If
 
+				_Running = False
 				_Timer.Stop()
 
 				If _FormHook IsNot Nothing Then
