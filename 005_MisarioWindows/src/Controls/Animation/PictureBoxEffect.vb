@@ -162,6 +162,9 @@ Public MustInherit Class PictureBoxEffect
     Protected Overridable Overloads Sub Dispose(ByVal disposing As Boolean)
         ' Later calls do nothing.
         If Not Me.disposedValue Then
+            [Stop]()
+            _Timer.Dispose()
+
             If Not _FastBitmapWorking Is Nothing Then
                 _FastBitmapWorking.Dispose()
                 _FastBitmapWorking = Nothing
