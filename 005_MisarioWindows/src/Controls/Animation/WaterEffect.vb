@@ -76,8 +76,7 @@ Public Class WaterEffect
                     xOffset = (_Waves(x - 1, y, _ActiveBuffer) - _Waves(x + 1, y, _ActiveBuffer)) >> 3
                     yOffset = (_Waves(x, y - 1, _ActiveBuffer) - _Waves(x, y + 1, _ActiveBuffer)) >> 3
 
-                    ' Pixels over flat water are skipped, so they keep whatever an earlier frame
-                    ' wrote.
+                    ' Pixels over flat water take the original pixel unshifted.
                     If xOffset <> 0 OrElse yOffset <> 0 Then
 
                         ' Keeps the source pixel inside the bitmap. The last column and row are
@@ -103,6 +102,9 @@ Public Class WaterEffect
                         _FastBitmapWorking.PixelArgb(4 * (xx + yy * _FastBitmapWorking.Width)) = _
                         _FastBitmapOriginal.PixelArgb(4 * (xx + xOffset + (yy + yOffset) * _FastBitmapWorking.Width))
 
+                    Else
+                        _FastBitmapWorking.PixelArgb(4 * (xx + yy * _FastBitmapWorking.Width)) = _
+                        _FastBitmapOriginal.PixelArgb(4 * (xx + yy * _FastBitmapWorking.Width))
                     End If
 
                 Next
@@ -196,8 +198,8 @@ Public Class WaterEffect
 
             For xx = -radius To radius
                 For yy = -radius To radius
-                    ' The last row and column are excluded, but row and column 0 can be written.
-                    If x + xx >= 0 AndAlso x + xx < _WaveWidth - 1 AndAlso y + yy >= 0 AndAlso y + yy < _WaveHeight - 1 Then
+                    ' The border rows and columns are excluded.
+                    If x + xx >= 1 AndAlso x + xx < _WaveWidth - 1 AndAlso y + yy >= 1 AndAlso y + yy < _WaveHeight - 1 Then
                         distance = System.Math.Sqrt(xx * xx + yy * yy)
                         If distance < radius Then
                             _Waves(x + xx, y + yy, _ActiveBuffer) = CType(System.Math.Cos(distance * System.Math.PI / radius) * height, Int16)
@@ -261,6 +263,11 @@ Public Class WaterEffect
                 _Control.Controls.Remove(_PictureBox)
                 _PictureBox.Dispose()
                 _PictureBox = Nothing
+                ' The snapshot taken in OnStart belongs to this effect alone.
+                If _OriginalImage IsNot Nothing Then
+                    _OriginalImage.Dispose()
+                    _OriginalImage = Nothing
+                End If
             End If
         Catch ex As Exception
             Exceptions.ExceptionHandler.HandleException(ex)
