@@ -83,6 +83,12 @@ Partial Public Class PaletteColorPicker
         Return MyBase.ProcessCmdKey(m, keyData)
     End Function
 
+    Protected Overrides Function ProcessKeyEventArgs(ByRef m As System.Windows.Forms.Message) As Boolean
+        ' Key-down messages have already been passed to OnKeyDown in ProcessCmdKey.
+        If m.Msg = WM_KEYDOWN OrElse m.Msg = WM_SYSKEYDOWN Then Return False
+        Return MyBase.ProcessKeyEventArgs(m)
+    End Function
+
     Private Sub RemovePendingMessages(ByVal msgMin As Integer, ByVal msgMax As Integer)
         ' Reading Handle on a disposed control fails, hence this check.
         If Not Me.IsDisposed Then
@@ -431,9 +437,11 @@ HandleError:
 
         Static blnHasTip As Boolean = False
 
-        If cell IsNot Nothing AndAlso cell.IsCustom AndAlso Not blnHasTip Then
-            m_cToolTip.SetToolTip(Me, "Right-click to define a custom color for this slot.")
-            blnHasTip = True
+        If cell IsNot Nothing AndAlso cell.IsCustom Then
+            If Not blnHasTip Then
+                m_cToolTip.SetToolTip(Me, "Right-click to define a custom color for this slot.")
+                blnHasTip = True
+            End If
         ElseIf blnHasTip Then
             m_cToolTip.SetToolTip(Me, "")
             blnHasTip = False
@@ -735,9 +743,8 @@ HandleError:
             If cell Is Nothing Then Exit Sub
 
             If cell.IsCustom Then
-                ' The colour comes from m_pDraggingCell, set in OnMouseDown, not from the drag
-                ' data.
-                cell.Color = m_pDraggingCell.Color
+                ' The colour comes from the drag data, which is the cell passed to DoDragDrop.
+                cell.Color = CType(drgevent.Data.GetData(GetType(ColorCell)), ColorCell).Color
                 ' The colour is written back so CustomColors reflects the dropped colour.
                 m_aCustomColors(cell.CustomIndex) = cell.Color
                 Me.RefreshBackBuffer()
