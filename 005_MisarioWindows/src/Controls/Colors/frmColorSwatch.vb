@@ -236,7 +236,7 @@ L0:
                 Dim Denominator As Single = CSng(Val(s(1)))
 
                 ' Calculate the value
-                If Denominator <> 0 Then fraction = Numerator / Denominator
+                If Denominator <> 0 Then fraction = Math.Max(0, Math.Min(1, Numerator / Denominator))
             End If
         End If
 
