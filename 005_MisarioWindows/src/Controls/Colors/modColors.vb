@@ -110,6 +110,10 @@ PROC_ERR:
 PROC_EXIT:
         Exit Function
 PROC_ERR:
+        Select Case HandleError(Err, True, False, MsgBoxResult.Abort, "")
+            Case MsgBoxResult.Retry : Resume
+            Case MsgBoxResult.Ignore : Resume Next
+        End Select
 
     End Function
 #End Region
