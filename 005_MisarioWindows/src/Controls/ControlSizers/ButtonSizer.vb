@@ -11,6 +11,7 @@ Namespace Controls.ControlSizers
         ''' </summary>
         Private _Image As Image
         Private _Button As Button
+        Private _Thumbnail As Image
 
         Protected Overrides Sub OnResize(ByVal scale As System.Drawing.PointF)
             MyBase.OnResize(scale)
@@ -18,11 +19,16 @@ Namespace Controls.ControlSizers
             'Resize and show button image
             If Not IsNothing(_Image) Then
                 ' For example, a 32x32 image at scale (1.5, 2) becomes a 48x64 thumbnail.
-                _Button.Image = _Image.GetThumbnailImage( _
+                Dim oldThumbnail As Image = _Thumbnail
+                _Thumbnail = _Image.GetThumbnailImage( _
                     _Image.Width * scale.X, _
                     _Image.Height * scale.Y, _
                     AddressOf GetThumbnailCallback, _
                     IntPtr.Zero)
+                _Button.Image = _Thumbnail
+                If Not IsNothing(oldThumbnail) Then
+                    oldThumbnail.Dispose()
+                End If
             End If
         End Sub
 
