@@ -60,8 +60,8 @@ Namespace Controls
 
         <Category("Behavior")> _
         <Description("Determines if the control will automatically layout buttons on the strip.")> _
-        <EditorAttribute(GetType(CollectionEditor), GetType(Drawing.Design.UITypeEditor))> _
-        <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
+        <DefaultValue(True)> _
+        <DesignerSerializationVisibility(DesignerSerializationVisibility.Visible)> _
         Public Property AutoLayout() As Boolean
             Get
                 Return _AutoLayout
@@ -192,6 +192,7 @@ Namespace Controls
                     Case System.Windows.Forms.HorizontalAlignment.Center
                         'figure out the total width of the buttons
                         Dim iWidth As Int32 = 0
+                        Dim bCounted As Boolean = False
 
                         ' Total width of the visible buttons, e.g. three of width 75 with spacing
                         ' 5 give 235.
@@ -199,7 +200,8 @@ Namespace Controls
                             btn = TryCast(Me.Controls.Item(index), Button)
                             If btn IsNot Nothing AndAlso btn.Visible = True Then
                                 iWidth += btn.Width
-                                If index > 0 Then iWidth += _ButtonSpacing
+                                If bCounted Then iWidth += _ButtonSpacing
+                                bCounted = True
                             End If
                         Next
 
