@@ -15,8 +15,9 @@ Namespace Controls
         Protected Overrides Sub OnPaint(ByVal pe As System.Windows.Forms.PaintEventArgs)
 
             With pe.Graphics
-                Dim pen As New Pen(Color.FromArgb(128, 128, 128))   'System grayish color
-                .DrawLine(pen, New Point(0, 0), New Point(Width, 0))
+                Using pen As New Pen(Color.FromArgb(128, 128, 128))   'System grayish color
+                    .DrawLine(pen, New Point(0, 0), New Point(Width, 0))
+                End Using
                 .DrawLine(Pens.White, New Point(0, 1), New Point(Width, 1))
             End With
             MyBase.OnPaint(pe)
