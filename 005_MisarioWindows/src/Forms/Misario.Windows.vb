@@ -460,8 +460,9 @@ Namespace Forms
 
 		Public Shared Function ClientAreaToBitmap(ByVal ctl As Control) As Bitmap
 			Dim b As Bitmap = Nothing
+			Dim ctlGraphics As System.Drawing.Graphics = Nothing
 			Try
-				Dim ctlGraphics As System.Drawing.Graphics = ctl.CreateGraphics
+				ctlGraphics = ctl.CreateGraphics
 				b = New Bitmap(ctl.ClientRectangle.Width, ctl.ClientRectangle.Height, ctlGraphics)
 				Dim bmpGraphics As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(b)
 				Dim hdcSource As IntPtr = ctlGraphics.GetHdc
@@ -476,6 +477,8 @@ Namespace Forms
 				bmpGraphics.Dispose()
 			Catch ex As Exception
 				ExceptionHandler.HandleException(ex)
+			Finally
+				If Not IsNothing(ctlGraphics) Then ctlGraphics.Dispose()
 			End Try
 			Return b
 		End Function
