@@ -87,7 +87,7 @@ Namespace Forms
         ''' <summary> 
         ''' Win32 imports
         ''' </summary>
-        Private Overloads Declare Function SystemParametersInfo Lib "user32" Alias "SystemParametersInfoA" (ByVal uiAction As Integer, ByVal uiParam As Integer, ByRef ncMetrics As NONCLIENTMETRICS, ByVal fWinIni As Integer) As Boolean
+        Private Overloads Declare Auto Function SystemParametersInfo Lib "user32" (ByVal uiAction As Integer, ByVal uiParam As Integer, ByRef ncMetrics As NONCLIENTMETRICS, ByVal fWinIni As Integer) As Boolean
 
         Private Overloads Declare Function SystemParametersInfo Lib "user32" Alias "SystemParametersInfoA" (ByVal uiAction As Integer, ByVal uiParam As Integer, ByRef result As Integer, ByVal fWinIni As Integer) As Boolean
 
@@ -188,7 +188,7 @@ Namespace Forms
             ' if not set, resort to fully-qualified assembly name
             Dim attrib As Attribute
             Dim apa As AssemblyProductAttribute
-            attrib = Attribute.GetCustomAttribute(System.Reflection.Assembly.GetCallingAssembly(), GetType(AssemblyProductAttribute))
+            attrib = Attribute.GetCustomAttribute(System.Reflection.Assembly.GetEntryAssembly(), GetType(AssemblyProductAttribute))
             ' Without the attribute, apa is Nothing and reading Product raises. On Error Resume
             ' Next then continues with _DefaultTitle still empty, so the name fallback below
             ' applies.
@@ -197,7 +197,7 @@ Namespace Forms
             If _DefaultTitle Is Nothing Then _DefaultTitle = ""
             If Len(_DefaultTitle) = 0 Then
                 ' Takes the simple name before the first comma of the assembly's full name.
-                Dim tokens() As String = Split(System.Reflection.Assembly.GetCallingAssembly.FullName, ",")
+                Dim tokens() As String = Split(System.Reflection.Assembly.GetEntryAssembly.FullName, ",")
                 If Not IsNothing(tokens) AndAlso tokens.Length > 0 Then
                     _DefaultTitle = Trim(tokens(0))
                 End If
@@ -319,6 +319,7 @@ Namespace Forms
              SystemInformation.CaptionButtonSize.Width - _
              SystemInformation.Border3DSize.Width * 2
             Dim captionSize As System.Drawing.Size = MeasureString(Me.Title, maxWidth, captionFont)
+            captionFont.Dispose()
 
             captionSize.Width = captionSize.Width + (SystemInformation.CaptionButtonSize.Width + _
                 (SystemInformation.Border3DSize.Width * 2))
