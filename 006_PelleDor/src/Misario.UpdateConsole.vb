@@ -586,6 +586,7 @@ Partial Public Class frmMain
             Dim mhtml As String = _Manager.GetReleaseNotesForUpdate(hi)
             If Len(mhtml) > 0 Then
                 OpenReleaseNotesBrowser(hi, mhtml)
+                Return True
             Else
                 MsgBox("There was a problem getting the release notes for this update.  We apologize for any inconvenience.", MsgBoxStyle.Exclamation, "View Release Notes")
             End If
