@@ -98,6 +98,7 @@ Partial Class MyApplication
 
         Catch ex As Exception
             modMain.HandleError(ex, "")
+            e.Cancel = True
             System.Windows.Forms.Application.Exit()
         End Try
     End Sub
