@@ -37,8 +37,9 @@ Public Class frmInstallReminder
       Return _UpdateList
     End Get
     Set(ByVal value As List(Of UpdateHistoryItem))
-      ' Assigning Nothing makes the sort throw; the handler in LoadUpdateList reports it and the
-      ' list view keeps its old items.
+      ' Before the form has a handle the list is only stored, and the Load handler fills the list
+      ' view. After that, assigning Nothing makes the sort throw; the handler in LoadUpdateList
+      ' reports it and the list view keeps its old items.
       _UpdateList = value
       LoadUpdateList()
     End Set
@@ -81,11 +82,10 @@ Public Class frmInstallReminder
   Private Sub LoadUpdateList()
     Try
 
-      ' InvokeRequired and BeginInvoke both depend on a window handle, so one is created before
-      ' either is used, even if the form is not yet shown.
+      ' InvokeRequired and BeginInvoke both depend on a window handle, so until the form has one
+      ' the list is left for the Load handler to fill on the form's own thread.
       If Not Me.IsHandleCreated = True Then
-        ' Force creation of a Window handle
-        Me.CreateHandle()
+        Exit Sub
       End If
 
       If lvUpdateList.InvokeRequired = True Then
@@ -131,7 +131,10 @@ Public Class frmInstallReminder
 
 #Region " Event Handlers "
   Private Sub frmInstallReminder_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-    ' Do Nothing
+    ' Fill the list view with any list assigned before the handle existed
+    If _UpdateList IsNot Nothing Then
+      LoadUpdateList()
+    End If
   End Sub
 
   Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
