@@ -436,7 +436,7 @@ Partial Public Class frmMain
             ElseIf HashesMatch(Potential, "jaUh632sb6i2iunc14fAbnhBlk0=") Then
 
                 Me._Ellipsoid = New WaterEffect(Me.tpAbout)
-                Dim LocationInTabPage As Point = Me.tpAbout.PointToClient(Me.PointToScreen(Control.MousePosition))
+                Dim LocationInTabPage As Point = Me.tpAbout.PointToClient(Control.MousePosition)
                 Me._Ellipsoid.Start()
                 DirectCast(Me._Ellipsoid, WaterEffect).PutDrop( _
                     LocationInTabPage.X, _
@@ -539,15 +539,16 @@ Partial Public Class frmMain
                 Me._TaskBarNotificationQueue.Enqueue(New TaskBarNotification("Blazing Saddles = Awesome"))
             ElseIf HashesMatch(Potential, "QMeRqNHPx1T8abatf6AkwG7mLBc=") Then
                 SoundHelpers.PlaySoundResource("flip.dat", , GetType(UpdateManager))
-                Dim p As New Process
-                p.StartInfo.FileName = "http://images.google.com/images?q=misario"
-                p.StartInfo.Verb = "open"
-                Try
-                    ' Opens through the shell's default handler. A failure to launch is
-                    ' ignored.
-                    p.Start()
-                Catch
-                End Try
+                Using p As New Process
+                    p.StartInfo.FileName = "http://images.google.com/images?q=misario"
+                    p.StartInfo.Verb = "open"
+                    Try
+                        ' Opens through the shell's default handler. A failure to launch is
+                        ' ignored.
+                        p.Start()
+                    Catch
+                    End Try
+                End Using
             End If
 
         Catch ex As Exception
