@@ -140,15 +140,16 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Returns True when nothing is waiting, or when the user chose Install and
     ''' ValidateManualInstall passed. It returns False on cancel, on any other response, on failed
-    ''' validation, or on an exception, and the caller reschedules the reminder on False.
+    ''' validation, on an exception, or while the form has no window handle, and the caller
+    ''' reschedules the reminder on False.
     ''' </summary>
     Private Function HandleInstallReminder() As Boolean
         Dim ReturnVal As Boolean = False
 
         Try
-            ' InvokeRequired reports False while the form has no window handle, so the handle is
-            ' created first so the check can route the call to the UI thread.
-            If (Not Me.IsHandleCreated) Then CreateHandle()
+            ' InvokeRequired reports False while the form has no window handle, so without a
+            ' handle the call cannot reach the UI thread and the reminder is left pending.
+            If (Not Me.IsHandleCreated) Then Return False
             If Me.InvokeRequired Then
                 Dim d As New HandleInstallReminderDelegate(AddressOf HandleInstallReminder)
                 Return CType(Me.Invoke(d), Boolean)
