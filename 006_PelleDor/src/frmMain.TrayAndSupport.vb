@@ -99,6 +99,7 @@ Partial Public Class frmMain
             ' Reinstall is hidden by default and shown only for an item whose status is
             ' Installed_but_Not_By_DUS.
             miReinstallNow.Visible = False
+            miInstalledReleaseNotes.Visible = False
             If lvUpdateHistory.SelectedItems.Count > 0 Then
                 ' Each row's Tag must hold an UpdateHistoryItem; any other Tag makes DirectCast
                 ' throw, which the handler below reports.
