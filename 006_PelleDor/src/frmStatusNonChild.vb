@@ -126,16 +126,16 @@ Partial Public Class frmStatusNonChild
                 Dim TextRect As Rectangle
                 Dim ImageRect As Rectangle
                 Dim Margin As Integer = 6
-                Dim Bounds As Rectangle = e.ClipRectangle
+                Dim Bounds As Rectangle = Me.ClientRectangle
 
                 ImageRect = _
-                  New Rectangle(e.ClipRectangle.Left + Margin, _
-                    e.ClipRectangle.Top + (((e.ClipRectangle.Height \ 2) - (_Icon.Height \ 2))), _
+                  New Rectangle(Bounds.Left + Margin, _
+                    Bounds.Top + (((Bounds.Height \ 2) - (_Icon.Height \ 2))), _
                     _Icon.Width, _Icon.Height)
                 TextRect = _
                   New Rectangle(ImageRect.Right + Margin, _
-                    e.ClipRectangle.Top, _
-                    e.ClipRectangle.Width - ImageRect.Width - (Margin * 3), e.ClipRectangle.Height)
+                    Bounds.Top, _
+                    Bounds.Width - ImageRect.Width - (Margin * 3), Bounds.Height)
 
                 sf = New StringFormat
 
