@@ -81,6 +81,11 @@ Public Class ControlInverter
                     _Control.Controls.Remove(_PictureBox)
                     _PictureBox.Dispose()
                     _PictureBox = Nothing
+                    ' The snapshot taken in OnStart belongs to this effect alone.
+                    If _OriginalImage IsNot Nothing Then
+                        _OriginalImage.Dispose()
+                        _OriginalImage = Nothing
+                    End If
                 End If
             Catch ex As Exception
                 ExceptionHandler.HandleException(ex)
