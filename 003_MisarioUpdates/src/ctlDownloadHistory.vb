@@ -31,7 +31,8 @@ Public Class ctlDownloadHistory
 
       'check to see if control has been disposed
       If Me.IsDisposed Then Exit Sub
-      If Not Me.IsHandleCreated Then Me.CreateHandle()
+      ' Without a handle the list is filled when the handle is created on the UI thread.
+      If Not Me.IsHandleCreated Then Exit Sub
 
       lvDownloads.BeginUpdate()
       lvDownloads.Items.Clear()
@@ -81,6 +82,11 @@ Public Class ctlDownloadHistory
         SetupControl()
     End Sub
 
+    Protected Overrides Sub OnHandleCreated(ByVal e As EventArgs)
+        MyBase.OnHandleCreated(e)
+        If _History IsNot Nothing Then RefreshHistory()
+    End Sub
+
     Public Property Manager() As UpdateManager
         Get
             Return _Manager
@@ -119,12 +125,13 @@ Public Class ctlDownloadHistory
 
     Private Sub _LoadWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles _LoadWorker.DoWork
         Try
-            _History = New DownloadHistory
-            _History.Load(enumDownloadType.Any)
+            Dim loadedHistory As New DownloadHistory
+            loadedHistory.Load(enumDownloadType.Any)
 
             ' An ascending date sort followed by a reverse lists the newest downloads first.
-            _History.Sort(New ByDateHistoryComparer)
-            _History.Reverse()
+            loadedHistory.Sort(New ByDateHistoryComparer)
+            loadedHistory.Reverse()
+            _History = loadedHistory
 
             RefreshHistory()
         Catch ex As Exception
