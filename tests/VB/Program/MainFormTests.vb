@@ -55,6 +55,19 @@ Namespace Program
         End Function
 
         <Fact>
+        Public Sub InstalledMenuOffersNoReleaseNotesWithoutASelection()
+            Dim f As New PelleDor.frmMain
+            Try
+                Dim mi As ToolStripMenuItem = CType([Get](f, "miInstalledReleaseNotes"), ToolStripMenuItem)
+                mi.Available = True
+                GetType(PelleDor.frmMain).GetMethod("ctxInstalled_Opening", Flags).Invoke(f, New Object() {Nothing, New System.ComponentModel.CancelEventArgs()})
+                Assert.False(mi.Available)
+            Finally
+                Close(f)
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub StatusFollowsItsPriorityOrder()
             Dim f As New PelleDor.frmMain
             Dim state As String = ""

@@ -14,6 +14,9 @@ Public Class DataHelpersTests
         Assert.True(DataHelpers.IsUTCTimeString("2015-06-03T14:25:07+00:00"))
         Assert.False(DataHelpers.IsUTCTimeString("03/06/2015 14:25"))
         Assert.Equal(Date.MinValue, DataHelpers.FromUTCTimeString("no date"))
+        ' An offset is taken off to give UTC, and a date that does not exist is not a UTC string.
+        Assert.Equal(New Date(2015, 6, 3, 12, 25, 7), DataHelpers.FromUTCTimeString("2015-06-03T14:25:07+02:00"))
+        Assert.False(DataHelpers.IsUTCTimeString("2015-02-30T14:25:07+00:00"))
     End Sub
 
     <Fact>

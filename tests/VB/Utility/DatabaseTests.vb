@@ -33,6 +33,21 @@ Namespace Utility
             End Using
         End Sub
 
+        <Fact>
+        Public Sub DeleteMarksALoadedRowForTheNextUpdate()
+            Dim dt As New System.Data.DataTable
+            dt.Columns.Add("ID", GetType(Integer))
+            dt.Rows.Add(1)
+            dt.Rows.Add(2)
+            dt.AcceptChanges()
+            Dim rs As New Recordset
+            rs.Open(dt)
+            rs.Delete()
+            Assert.Equal(System.Data.DataRowState.Deleted, dt.Rows(0).RowState)
+            Assert.Equal(1, rs.RecordCount)
+            Assert.Equal(2, CInt(rs.Fields("ID").Value))
+        End Sub
+
     End Class
 
 End Namespace

@@ -127,6 +127,8 @@ Public Class LibraryTests
         Assert.Equal("Ortho", back.Name)
         Assert.Equal(2, back.Versions.Count)
         Assert.Equal(9, back.Versions("server"))
+        Dim accented As New Product With {.Name = "Caf" & ChrW(233)}
+        Assert.Equal(accented.Name, ClassSerialization.DeserializeObjectFromXmlString(Of Product)(ClassSerialization.SerializeObjectToXmlString(accented)).Name)
     End Sub
 
     Private Class Setting

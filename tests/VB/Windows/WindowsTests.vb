@@ -18,7 +18,7 @@ End Class
 
 ''' <summary>
 ''' The rules 005's jobs rest on: list item values, combo selection by value, the button strip's
-''' layout, wizard navigation, the animation loop and the HSB colour conversion.
+''' layout, wizard navigation, the animation loop, the fire effect and the HSB colour conversion.
 ''' </summary>
 <Collection("WinForms")>
 Public Class WindowsTests
@@ -81,6 +81,9 @@ Public Class WindowsTests
             ' A hidden button leaves no gap.
             buttons(1).Visible = False
             Assert.Equal(New Integer() {123, 203}, {buttons(0).Left, buttons(2).Left})
+            buttons(1).Visible = True
+            buttons(0).Visible = False
+            Assert.Equal(New Integer() {123, 203}, {buttons(1).Left, buttons(2).Left})
             Assert.Throws(Of ArgumentException)(Sub() strip.Controls.Add(New Label))
             Assert.Equal(3, strip.Controls.Count)
         End Using
@@ -181,6 +184,22 @@ Public Class WindowsTests
             pb.SetImage(New Bitmap(2, 2))
             Assert.Null(frames(0).Image)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub FireEffectStartsOnATallPictureWithoutAnError()
+        Dim handled As New List(Of Exception)
+        Dim onHandled As Misario.Utility.Exceptions.ExceptionHandlingEventHandler = Sub(e) handled.Add(e.Info.Exception)
+        AddHandler Misario.Utility.Exceptions.ExceptionHandler.ExceptionHandled, onHandled
+        Try
+            Using pb As New PictureBox With {.Image = New Bitmap(40, 200)}, fire As New FireEffect(pb)
+                fire.Start()
+                fire.Stop()
+            End Using
+        Finally
+            RemoveHandler Misario.Utility.Exceptions.ExceptionHandler.ExceptionHandled, onHandled
+        End Try
+        Assert.Empty(handled)
     End Sub
 
     <Fact>
