@@ -38,12 +38,12 @@ Namespace Data
             Try
                 stm = SerializeObjectToXmlStream(obj, objType, sRootElement)
                 If (Not IsNothing(stm) AndAlso stm.CanRead) Then
-                    Dim asEncoding As New UTF8Encoding()
+                    Dim utf8 As New UTF8Encoding()
                     Dim br As BinaryReader = New BinaryReader(stm)
                     ' The serializer leaves the position at the end, so the stream is rewound
                     ' before reading.
                     stm.Seek(0, SeekOrigin.Begin)
-                    res = New String(asEncoding.GetChars(br.ReadBytes(CInt(stm.Length)))).TrimStart(ChrW(&HFEFF))
+                    res = New String(utf8.GetChars(br.ReadBytes(CInt(stm.Length)))).TrimStart(ChrW(&HFEFF))
                 End If
             Catch ex As Exception
 

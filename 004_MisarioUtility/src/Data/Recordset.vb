@@ -1389,9 +1389,9 @@ L0:
                         If Len(str) > 0 Then '9-18-08: emergency fix when decrypting length issue
                             Dim dat() As Byte = Convert.FromBase64String(str)
                             Dim crypt As New Misario.Utility.Crypto.DPDat
-                            Dim ascii As New System.Text.UTF8Encoding()
+                            Dim utf8 As New System.Text.UTF8Encoding()
                             dat = crypt.DecryptValue(dat)
-                            str = ascii.GetString(dat)
+                            str = utf8.GetString(dat)
                             Return str
                         Else
                             Return str
@@ -1404,10 +1404,10 @@ L0:
                     Try
                         If Not IsNothing(value) AndAlso Len(value) > 0 Then '9-18-08: emergency fix when decrypting len issue
                             Dim crypt As New Misario.Utility.Crypto.DPDat
-                            Dim ascii As New System.Text.UTF8Encoding()
+                            Dim utf8 As New System.Text.UTF8Encoding()
                             ' UTF-8 encodes every character; plain 7-bit text gives the same bytes
                             ' as ASCII.
-                            Dim b() As Byte = ascii.GetBytes(value)
+                            Dim b() As Byte = utf8.GetBytes(value)
                             b = crypt.EncryptValue(b)
                             ' The stored value is Base64 text, about four characters for every
                             ' three encrypted bytes, so the column must hold strings.
@@ -1433,7 +1433,7 @@ L0:
                             Dim b() As Byte = CType(o, Byte())
                             Dim ms As New MemoryStream(b)
                             Dim z As New System.IO.Compression.GZipStream(ms, System.IO.Compression.CompressionMode.Decompress, True)
-                            Dim ascii As New System.Text.UTF8Encoding()
+                            Dim utf8 As New System.Text.UTF8Encoding()
                             Dim outStream As New MemoryStream
                             z.CopyTo(outStream)
                             b = outStream.ToArray
@@ -1441,7 +1441,7 @@ L0:
                             z.Dispose()
                             ms.Dispose()
                             outStream.Dispose()
-                            s = ascii.GetString(b)
+                            s = utf8.GetString(b)
                             Return s
                         Else
                             Return ""
@@ -1454,8 +1454,8 @@ L0:
                     Try
                         ' Empty text and Nothing are stored as DBNull, so both read back as "".
                         If Not IsNothing(value) AndAlso Len(value) > 0 Then
-                            Dim ascii As New System.Text.UTF8Encoding()
-                            Dim b() As Byte = ascii.GetBytes(value)
+                            Dim utf8 As New System.Text.UTF8Encoding()
+                            Dim b() As Byte = utf8.GetBytes(value)
                             Dim ms As New MemoryStream
                             Dim z As New System.IO.Compression.GZipStream(ms, System.IO.Compression.CompressionMode.Compress, True)
                             z.Write(b, 0, b.Length)
