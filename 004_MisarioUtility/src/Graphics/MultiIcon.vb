@@ -79,6 +79,7 @@ Public Class MultiIcon
             .Add(New Size(48, 48))
             .Add(New Size(64, 64))
             .Add(New Size(128, 128))
+            .Add(New Size(12, 12))
         End With
 
         Exit Sub
@@ -165,14 +166,12 @@ ErrorHandler:
         bih.biClrImportant = 0      '  // Not Used
 
 
-        ' The mask is one bit per pixel, rounded up to a whole byte. For 32x32 at 32 bits this
-        ' gives 1024 pixels, 4096 colour bytes and 128 mask bytes. For 5x5 it gives 25 pixels, 25
-        ' \ 8 = 3 bytes plus 1 for the remainder, so 4 mask bytes.
+        ' The mask is one bit per pixel, and each mask row is padded to a whole 4 bytes. For 32x32
+        ' at 32 bits this gives 1024 pixels, 4096 colour bytes and 128 mask bytes. For 16x16 a row
+        ' of 2 bytes is padded to 4, so 64 mask bytes.
         Dim PixBufSize As Int32 = bmp.Width * bmp.Height
         Dim ColBufSize As Int32 = (PixBufSize * Icon.BitCount) \ 8
-        Dim MaskBufSize As Int32 = PixBufSize \ 8
-        Dim remainder As Int32 = PixBufSize Mod 8
-        If remainder > 0 Then MaskBufSize += 1
+        Dim MaskBufSize As Int32 = ((bmp.Width + 31) \ 32) * 4 * bmp.Height
 
         ' Replaces the 0 set above. It counts colour and mask bytes, not the header.
         bih.biSizeImage = ColBufSize + MaskBufSize
@@ -194,7 +193,12 @@ ErrorHandler:
         buffer = BitmapToByteArray(bmp)
         If IsNothing(buffer) = False Then
             _Stream.Seek(offset, SeekOrigin.Begin)
-            _Stream.Write(buffer, 0, buffer.Length)
+            ' The header's positive height makes the rows bottom-up, so the bitmap's last row is
+            ' written first.
+            Dim rowLength As Integer = buffer.Length \ bmp.Height
+            For row As Integer = bmp.Height - 1 To 0 Step -1
+                _Stream.Write(buffer, row * rowLength, rowLength)
+            Next
             offset += buffer.Length
         End If
 
