@@ -271,13 +271,13 @@ ErrorHandler:
                     ' Existing slots are replaced with an alpha bitmap. Past the end the icon is
                     ' appended, so it lands at intIndex only when the list holds exactly intIndex
                     ' images.
-                    If objImageList.Images.Count > intIndex Then
+                    If objImageList.Images.Count > intIndex AndAlso Not ico Is Nothing Then
                         objImageList.Images.Item(intIndex) = IconToAlphaBitmap(ico)
                     ElseIf Not ico Is Nothing Then
                         objImageList.Images.Add(ico)
                     Else
                         ' When the named icon has no instance of this size and depth, the "blank"
-                        ' resource fills the new slot instead.
+                        ' resource fills its slot instead.
                         strIcon = "blank"
                         mi = GetMultiIconFromResource(strIcon, type)
                         ico = mi.GetIconBySize(objImageList.ImageSize, objImageList.ColorDepth)
