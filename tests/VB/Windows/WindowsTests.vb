@@ -5,6 +5,7 @@ Imports System.Windows.Forms
 Imports Misario.Windows.Controls
 Imports Misario.Windows.Controls.Animation
 Imports Misario.Windows.Controls.Colors
+Imports Misario.Windows.Controls.ControlSizers
 Imports Misario.Windows.Forms
 Imports Misario.Windows.Wizards
 
@@ -227,6 +228,31 @@ Public Class WindowsTests
             p.SelectedColor = Color.FromArgb(1, 2, 3)
             Assert.True(p.SelectedColor.IsEmpty)
             Assert.Equal(0, raised)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ResizeManagerKeepsTheAspectRatioAndLetsGoOnDetach()
+        Using pnl As New Panel With {.Size = New Size(400, 300)}
+            ResizeManager.Attach(pnl, True)
+            Try
+                ' The width changed most, so the height follows it.
+                pnl.Size = New Size(500, 310)
+                Assert.Equal(New Size(500, 375), pnl.Size)
+            Finally
+                ResizeManager.Detach(pnl)
+            End Try
+        End Using
+        Using frm As New Form With {.ClientSize = New Size(300, 200)}, pnl As New Panel With {.Bounds = New Rectangle(0, 0, 200, 100)}, child As New Panel With {.Bounds = New Rectangle(10, 10, 50, 20)}
+            pnl.Controls.Add(child)
+            frm.Controls.Add(pnl)
+            frm.Show()
+            ResizeManager.Attach(pnl)
+            ResizeManager.Detach(pnl)
+            ' The end of a drag on the form's border no longer rescales the detached panel.
+            pnl.Size = New Size(400, 200)
+            GetType(Form).GetMethod("OnResizeEnd", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, {EventArgs.Empty})
+            Assert.Equal(New Rectangle(10, 10, 50, 20), child.Bounds)
         End Using
     End Sub
 

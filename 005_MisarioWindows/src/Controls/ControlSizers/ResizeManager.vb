@@ -81,6 +81,7 @@ Namespace Controls.ControlSizers
         Public Shared Sub Detach(ByVal ctl As Control)
             If _ParentControls.ContainsKey(ctl) Then
                 Dim oTopSizer As TopLevelControlSizer = _ParentControls(ctl)
+                oTopSizer.UnbindForm()
 
                 'finally, remove the top level sizer - since it's going to die here
                 _ParentControls.Remove(ctl)

@@ -47,7 +47,7 @@ Namespace Controls.ControlSizers
                 Dim widthDelta As Single = System.Math.Abs(CSng(CDbl(_Control.Size.Width) / CDbl(_PreviousSize.Width) - 1))
                 Dim heightDelta As Single = System.Math.Abs(CSng(CDbl(_Control.Size.Height) / CDbl(_PreviousSize.Height) - 1))
 
-                If widthDelta > heightDelta Then
+                If widthDelta < heightDelta Then
                     _Control.Size = New Size(_Control.Size.Height * _AspectRatio, _Control.Size.Height)
                 Else
                     _Control.Size = New Size(_Control.Size.Width, _Control.Size.Width / _AspectRatio)
@@ -162,6 +162,17 @@ Namespace Controls.ControlSizers
 
             ResizeManager.Detach(ctl)
 
+        End Sub
+
+        ''' <summary>
+        ''' Unhooks the form handlers, so a detached control is no longer rescaled with its form.
+        ''' </summary>
+        Friend Sub UnbindForm()
+            If Not IsNothing(_ParentForm) Then
+                RemoveHandler _ParentForm.ResizeBegin, AddressOf Form_ResizeBegin
+                RemoveHandler _ParentForm.ResizeEnd, AddressOf Form_ResizeEnd
+                RemoveHandler _ParentForm.Resize, AddressOf Form_Resize
+            End If
         End Sub
 
 #End Region
