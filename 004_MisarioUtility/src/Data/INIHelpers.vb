@@ -215,7 +215,8 @@ ErrorHandler:
         End If
     End Function
     Public Shared Function SetValue(ByVal sKey As String, ByVal value As Double, Optional ByVal sSection As String = "") As Boolean
-        Return SetValue(sKey, Convert.ToString(value), sSection)
+        ' Written with "." as the decimal separator, the one Val reads back in GetValueDbl.
+        Return SetValue(sKey, Convert.ToString(value, System.Globalization.CultureInfo.InvariantCulture), sSection)
     End Function
 
     Public Shared Function GetValueBool(ByVal sKey As String, Optional ByVal sSection As String = "", Optional ByVal sDefault As String = "") As Boolean
