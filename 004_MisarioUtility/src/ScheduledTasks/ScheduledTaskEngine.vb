@@ -201,16 +201,21 @@ Public Class ScheduledTaskEngine
             ' Copied first because Cancel may raise StatusChanged, whose handler removes the task
             ' from _TaskList and would break an enumeration over it.
             Dim taskList As New List(Of IScheduledTask)
-            For Each task As IScheduledTask In _TaskList
-                taskList.Add(task)
-            Next
+            SyncLock _SyncObj
+                For Each task As IScheduledTask In _TaskList
+                    taskList.Add(task)
+                Next
+            End SyncLock
 
             For Each task As IScheduledTask In taskList
                 task.Cancel()
                 ' Each cancel adds 100 ms, so 20 tasks take at least 2 s.
                 Thread.Sleep(100)
             Next
-            _TaskList.Clear()
+            ' Only the cancelled tasks go; a task added meanwhile stays queued.
+            SyncLock _SyncObj
+                _TaskList.RemoveAll(AddressOf taskList.Contains)
+            End SyncLock
             Start()
         Catch ex As Exception
             ExceptionHandler.HandleException(ex)
