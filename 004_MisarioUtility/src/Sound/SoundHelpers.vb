@@ -46,6 +46,10 @@ Public Class SoundHelpers
     End Try
   End Sub
   ''' <summary>
+  ''' The buffer of the last asynchronous sound, pinned while the sound may still read it.
+  ''' </summary>
+  Private Shared _AsyncWavBytes As System.Runtime.InteropServices.GCHandle
+  ''' <summary>
   ''' Play Wav Sounds from a byte()
   ''' </summary>
   ''' <param name="WavBytes"></param>
@@ -59,7 +63,15 @@ Public Class SoundHelpers
           ' SND_MEMORY makes the first argument an in-memory WAV image rather than a sound name.
           Unmanaged.PlaySound(WavBytes, IntPtr.Zero, Constants.SND_SYNC Or Constants.SND_MEMORY)
         Else
-          Unmanaged.PlaySound(WavBytes, IntPtr.Zero, Constants.SND_ASYNC Or Constants.SND_MEMORY)
+          ' The sound plays on after the call returns, so the buffer stays pinned until the next
+          ' asynchronous sound has replaced it.
+          Dim previous As System.Runtime.InteropServices.GCHandle = _AsyncWavBytes
+          _AsyncWavBytes = System.Runtime.InteropServices.GCHandle.Alloc(WavBytes, System.Runtime.InteropServices.GCHandleType.Pinned)
+          Try
+            Unmanaged.PlaySound(WavBytes, IntPtr.Zero, Constants.SND_ASYNC Or Constants.SND_MEMORY)
+          Finally
+            If previous.IsAllocated Then previous.Free()
+          End Try
         End If
       End If
     Catch
