@@ -959,11 +959,11 @@ L0:
         ''' <summary> Allows usage of for-each pattern on the recordset </summary>
         Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
             ' Enumerates the view's DataRowView items, honouring Filter and Sort. A closed
-            ' recordset returns Nothing, which For Each cannot use, so check IsOpen first.
+            ' recordset, such as one whose query returned no rows, enumerates nothing.
             If IsOpen Then
                 Return _Table.DefaultView.GetEnumerator
             Else
-                Return Nothing
+                Return New Object() {}.GetEnumerator
             End If
         End Function
 

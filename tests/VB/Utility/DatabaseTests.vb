@@ -30,6 +30,10 @@ Namespace Utility
                 Assert.Equal(#5/17/2026 1:45:10 PM#, rs.Fields("Seen").Value)
                 Assert.Equal(3, CInt(rs.Fields("Teeth").Value))
                 Assert.Equal(1, CInt(db.ExecuteScalar("SELECT COUNT(*) FROM Visits WHERE Teeth IS NULL")))
+                ' A query with no rows enumerates nothing.
+                For Each row As Object In db.OpenReadOnlyRecordset("SELECT Patient FROM Visits WHERE Teeth = 99")
+                    Assert.Null(row)
+                Next
             End Using
         End Sub
 
