@@ -28,7 +28,7 @@ Public Class INIHelpers
 #Region "Class Properties"
 
     ''' <summary>
-    ''' Holds the last non-empty section passed to a read or write, starting as "common" after
+    ''' Holds the last non-empty section passed to a read or write, starting as "Environment" after
     ''' initialization. Reads and writes use their own section argument, not this value.
     ''' </summary>
     Public Shared Property Section() As String
@@ -123,8 +123,8 @@ Public Class INIHelpers
 #Region "Public Methods"
 
     ''' <summary>
-    ''' The file named by Environment in section common is copied to a temp file, and reads use that
-    ''' copy. Later edits to the source are not seen, and writes never go to it.
+    ''' The file named by key common in section Environment is copied to a temp file, and reads
+    ''' use that copy. Later edits to the source are not seen, and writes never go to it.
     ''' </summary>
     Private Shared Function SetGlobalIni() As Boolean
 
