@@ -154,11 +154,7 @@ Namespace Controls.ControlSizers
             Dim ctl As Control = CType(sender, Control)
 
             'Unbind form events (if relevant) and remove the top level sizer
-            If Not IsNothing(_ParentForm) Then
-                RemoveHandler _ParentForm.ResizeBegin, AddressOf Form_ResizeBegin
-                RemoveHandler _ParentForm.ResizeEnd, AddressOf Form_ResizeEnd
-                RemoveHandler _ParentForm.Resize, AddressOf Form_Resize
-            End If
+            UnbindForm()
 
             ResizeManager.Detach(ctl)
 
